@@ -1,0 +1,412 @@
+Imports System.Diagnostics.FileVersionInfo
+Imports System.IO
+Imports System.Runtime.InteropServices
+Imports System.Security.Cryptography
+Imports System.Text
+Imports System.Threading
+Imports System.Windows.Forms
+Imports Microsoft.Win32.Registry
+Imports Microsoft.Win32.RegistryKey
+
+Partial Public Class frmMain
+    Inherits System.Windows.Forms.Form
+
+    Friend WithEvents grpFiles As System.Windows.Forms.GroupBox
+    Friend WithEvents btnFilesNext As System.Windows.Forms.Button
+    Friend WithEvents tvwFiles As System.Windows.Forms.TreeView
+    Friend WithEvents btnFilesCancel As System.Windows.Forms.Button
+
+#Region " Encryption "
+  Private Sub DecryptFiles(ByVal parent As TreeNode)
+    If parent Is Nothing Then Return
+    If TypeOf parent.Tag Is FileInfo Then fileName = DirectCast(parent.Tag, FileInfo).FullName Else fileName = DirectCast(parent.Tag, DirectoryInfo).FullName
+    If File.Exists(fileName) = True Then
+      If parent.Checked = True Then
+        GetInformation()
+        Dim decrypted As FileStream = New FileStream( _
+          fileName, _
+          FileMode.Open, _
+          FileAccess.Read, _
+          FileShare.None)
+        Dim rawReadBytes(115) As Byte
+        decrypted.Read(rawReadBytes, 0, 116)
+        Dim secondRawReadBytes As String = Encoding.ASCII.GetString(rawReadBytes)
+        decrypted.Close()
+
+        If secondRawReadBytes.Substring(0, 88) = HashSHA512ToBase64String(HashSHA512ToBase64String(txtPassword.Text) & secondRawReadBytes.Substring(88, 24).Trim) Then
+          Dim keySizeString As String = secondRawReadBytes.Substring(secondRawReadBytes.Length - 2, 2)
+          If keySizeString = "01" Then key = New Byte(7) {}
+          If keySizeString = "02" Then key = New Byte(15) {}
+          If keySizeString = "03" Then key = New Byte(23) {}
+          If keySizeString = "04" Then key = New Byte(31) {}
+          Dim cryptoAlgorithmString As String = secondRawReadBytes.Substring(secondRawReadBytes.Length - 4, 2)
+          If cryptoAlgorithmString = "01" Then If cancel = False Then DecryptDes(secondRawReadBytes)
+          If cryptoAlgorithmString = "02" Then If cancel = False Then DecryptRC2(secondRawReadBytes)
+          If cryptoAlgorithmString = "03" Then If cancel = False Then DecryptRijndael(secondRawReadBytes)
+          If cryptoAlgorithmString = "04" Then If cancel = False Then DecryptTdes(secondRawReadBytes)
+
+          If tempDecrypt = True AndAlso cancel = False Then
+            Me.Hide()
+
+            Dim openedProcess As New Process()
+
+            Try
+              openedProcess = Process.Start(fileName)
+
+              If openedProcess Is Nothing = False Then
+                Do Until openedProcess.HasExited = True
+                  Thread.Sleep(1000)
+                Loop
+
+                openedProcess.Dispose()
+              Else
+                AddAction("FileBarricader 2004 can not maintain the hook on the process it created.", 1, fileName)
+                UpdateStatus("Continuing deletion...")
+              End If
+            Catch ex As Exception
+              AddAction("An error has occurred! " & ex.Message, 1, fileName)
+              UpdateStatus("Continuing deletion...")
+            End Try
+
+            Dim File As FileInfo = New FileInfo(fileName)
+            pgbFile.Value = 0
+            pgbFile.Maximum = CType(File.Length, Int32)
+            pgbFiles.Value = 0
+            pgbFiles.Maximum = CType(File.Length, Int32)
+            allBytesWritten = 0
+            allFilesLength = CType(File.Length, Int64)
+            Me.Show()
+            Me.Activate()
+
+            If rbnSecurity1Pass.Checked = True Then
+              OverwriteFile()
+            ElseIf rbnSecurity2Pass.Checked = True Then
+              allFilesLength = CType((allFilesLength * 2), Int64)
+              pgbFiles.Maximum = (pgbFiles.Maximum * 2)
+              OverwriteFile()
+              OverwriteFile()
+            ElseIf rbnSecurity3Pass.Checked = True Then
+              allFilesLength = CType((allFilesLength * 3), Int64)
+              pgbFiles.Maximum = (pgbFiles.Maximum * 3)
+              OverwriteFile()
+              OverwriteFile()
+              OverwriteFile()
+            End If
+
+            If success = True Then DeleteFile() Else AddAction("Overwriting unsuccessful. Skipping deletion.", 1, fileName)
+            Application.DoEvents()
+            Return
+          Else
+            If success = True Then
+              If chkSecurityDelete.Checked = True Then
+                If chkSecurityResetFileAttributes.Checked = True Then
+                  If cancel = False Then
+                    Dim File As New FileInfo(fileName)
+                    File.Attributes = FileAttributes.Normal
+                    File = Nothing
+                  End If
+                End If
+                If chkSecurityOverwrite.Checked = True Then
+
+                  If rbnSecurity1Pass.Checked = True Then
+                    If cancel = False Then OverwriteFile()
+                  ElseIf rbnSecurity2Pass.Checked = True Then
+                    If cancel = False Then OverwriteFile()
+                    If cancel = False Then OverwriteFile()
+                  ElseIf rbnSecurity3Pass.Checked = True Then
+                    If cancel = False Then OverwriteFile()
+                    If cancel = False Then OverwriteFile()
+                    If cancel = False Then OverwriteFile()
+                  End If
+                End If
+
+                If success = True Then
+                  If cancel = False Then DeleteFile()
+                Else
+                  AddAction("Overwriting unsuccessful. Skipping deletion.", 1, fileName)
+                End If
+              End If
+            Else
+              If chkSecurityDelete.Checked = True Then AddAction("Decryption unsuccessful. Skipping deletion.", 1, fileName)
+            End If
+          End If
+        Else
+          AddAction("Incorrect password supplied!", 1, fileName)
+          Application.DoEvents()
+          Return
+        End If
+      End If
+      Application.DoEvents()
+    Else
+      For id As Int32 = 0 To parent.GetNodeCount(False) - 1
+        If cancel = False Then DecryptFiles(parent.Nodes(id))
+        If cancel = True Then Exit For
+      Next id
+    End If
+  End Sub
+
+  Private Sub DeleteFiles(ByVal parent As TreeNode)
+    If parent Is Nothing Then Return
+    Try
+      If TypeOf parent.Tag Is FileInfo Then fileName = DirectCast(parent.Tag, FileInfo).FullName Else fileName = DirectCast(parent.Tag, DirectoryInfo).FullName
+    Catch ex As Exception
+      MessageBox.Show("An error has occurred: " & ex.Message, _
+        "Error", MessageBoxButtons.OK, MessageBoxIcon.Error)
+      fileName = ""
+    End Try
+    If File.Exists(fileName) = True Then
+      If parent.Checked = True Then
+        GetInformation()
+        If chkDeleteResetFileAttributes.Checked = True Then
+          If cancel = False Then
+            Dim File As New FileInfo(fileName)
+            File.Attributes = FileAttributes.Normal
+            File = Nothing
+          End If
+        End If
+
+        If chkDeleteOverwrite.Checked = True Then
+          If rbnDelete1Pass.Checked = True Then
+            If cancel = False Then OverwriteFile()
+          ElseIf rbnDelete2Pass.Checked = True Then
+            If cancel = False Then OverwriteFile()
+            If cancel = False Then OverwriteFile()
+          ElseIf rbnDelete3Pass.Checked = True Then
+            If cancel = False Then OverwriteFile()
+            If cancel = False Then OverwriteFile()
+            If cancel = False Then OverwriteFile()
+          End If
+        End If
+
+        If success = True Or chkDeleteOverwrite.Checked = False Then
+          If cancel = False Then DeleteFile()
+        Else
+          AddAction("Overwriting unsuccessful. Skipping deletion.", 1, fileName)
+        End If
+      End If
+      Application.DoEvents()
+    Else
+      For id As Int32 = 0 To parent.GetNodeCount(False) - 1
+        If cancel = False Then DeleteFiles(parent.Nodes(id))
+        If cancel = True Then Exit For
+      Next
+    End If
+  End Sub
+
+  Private Sub btnProgressFinish_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnProgressFinish.Click
+    pgbFile.Visible = True
+    pgbFiles.Visible = True
+
+    Select Case btnProgressFinish.Text
+      Case "Finish"
+        running = True
+        btnProgressPrevious.Enabled = False
+        btnProgressFinish.Enabled = False
+
+        Select Case action
+          Case "encrypt"
+            If chkSecurityDelete.Checked = True Then
+              If rbnSecurity1Pass.Checked = True Then
+                allFilesLength = CType((allFilesLength * 2), Int64)
+              ElseIf rbnSecurity2Pass.Checked = True Then
+                allFilesLength = CType((allFilesLength * 3), Int64)
+              ElseIf rbnSecurity3Pass.Checked = True Then
+                allFilesLength = CType((allFilesLength * 4), Int64)
+              End If
+            End If
+            If allFilesLength > 2147483647 Then pgbFiles.Maximum = CType((allFilesLength / 1024), Int32) Else pgbFiles.Maximum = CType(allFilesLength, Int32)
+
+            SetBanner(currentStep, "Encrypting. Please wait...")
+            processStartTime = Now
+            AddAction("Process started:", 0, "")
+            UpdateStatus(processStartTime.ToShortTimeString & " " & processStartTime.ToShortDateString)
+            password = HashSHA512ToByteArray(txtPassword.Text)
+            For id As Int32 = 0 To tvwFiles.Nodes.Count - 1
+              EncryptFiles(tvwFiles.Nodes(id))
+              If cancel = True Then Exit For
+            Next id
+            processEndTime = Now
+            AddAction("Process completed:", 0, "")
+            UpdateStatus(processEndTime.ToShortTimeString & " " & processEndTime.ToShortDateString)
+            AddAction("Process duration:", 0, "")
+            UpdateStatus(processEndTime.Subtract(processStartTime).ToString)
+            SetBanner(currentStep, "Encrypting completed.")
+          Case "decrypt"
+            If chkSecurityDelete.Checked = True Then
+              If rbnSecurity1Pass.Checked = True Then
+                If tempDecrypt = False Then allFilesLength = CType((allFilesLength * 2), Int64)
+              ElseIf rbnSecurity2Pass.Checked = True Then
+                If tempDecrypt = False Then allFilesLength = CType((allFilesLength * 3), Int64)
+              ElseIf rbnSecurity3Pass.Checked = True Then
+                If tempDecrypt = False Then allFilesLength = CType((allFilesLength * 4), Int64)
+              End If
+            End If
+            If allFilesLength > 2147483647 Then pgbFiles.Maximum = CType((allFilesLength / 1024), Int32) Else pgbFiles.Maximum = CType(allFilesLength, Int32)
+
+            SetBanner(currentStep, "Decrypting. Please wait...")
+            processStartTime = Now
+            AddAction("Process started:", 0, "")
+            UpdateStatus(processStartTime.ToShortTimeString & " " & processStartTime.ToShortDateString)
+            password = HashSHA512ToByteArray(txtPassword.Text)
+            For id As Int32 = 0 To tvwFiles.Nodes.Count - 1
+              DecryptFiles(tvwFiles.Nodes(id))
+              If cancel = True Then Exit For
+            Next id
+            processEndTime = Now
+            AddAction("Process completed:", 0, "")
+            UpdateStatus(processEndTime.ToShortTimeString & " " & processEndTime.ToShortDateString)
+            AddAction("Process duration:", 0, "")
+            UpdateStatus(processEndTime.Subtract(processStartTime).ToString)
+            SetBanner(currentStep, "Decrypting completed.")
+          Case "delete"
+            If chkDeleteOverwrite.Checked = True Then
+              If rbnDelete1Pass.Checked = True Then
+                allFilesLength = CType((allFilesLength * 1), Int64)
+              ElseIf rbnDelete2Pass.Checked = True Then
+                allFilesLength = CType((allFilesLength * 2), Int64)
+              ElseIf rbnDelete3Pass.Checked = True Then
+                allFilesLength = CType((allFilesLength * 3), Int64)
+              End If
+            End If
+            If allFilesLength > 2147483647 Then pgbFiles.Maximum = CType((allFilesLength / 1024), Int32) Else pgbFiles.Maximum = CType(allFilesLength, Int32)
+
+            SetBanner(currentStep, "Deleting. Please wait...")
+            processStartTime = Now
+            AddAction("Process started:", 0, "")
+            UpdateStatus(processStartTime.ToShortTimeString & " " & processStartTime.ToShortDateString)
+            For id As Int32 = 0 To tvwFiles.Nodes.Count - 1
+              DeleteFiles(tvwFiles.Nodes(id))
+              If TypeOf tvwFiles.Nodes(id).Tag Is DirectoryInfo And chkDeleteFolders.Checked = True Then DeleteFolders(tvwFiles.Nodes(id), tvwFiles.Nodes(id).Checked)
+              If cancel = True Then Exit For
+            Next id
+            processEndTime = Now
+            AddAction("Process completed:", 0, "")
+            UpdateStatus(processEndTime.ToShortTimeString & " " & processEndTime.ToShortDateString)
+            AddAction("Process duration:", 0, "")
+            UpdateStatus(processEndTime.Subtract(processStartTime).ToString)
+            SetBanner(currentStep, "Deleting completed.")
+        End Select
+        btnProgressFinish.Text = "Close"
+        btnProgressFinish.Enabled = True
+        btnProgressFinish.Focus()
+        btnProgressCancel.Enabled = False
+        If chkShutdown.Checked = True Then ExitWin(17)
+      Case "Close" : Me.Close()
+    End Select
+  End Sub
+#End Region
+
+#Region " Status Update "
+  Private Sub AddAction(ByVal action As String, ByVal icon As Int32, ByVal file As String)
+    statusItem = lvwStatus.Items.Add(action)
+    Select Case icon
+      Case 0 : statusItem.ImageIndex = GetAssociatedFileIconIndex(Application.StartupPath & "\Info.ico", False) : statusItem.ForeColor = System.Drawing.Color.Blue
+      Case 1 : statusItem.ImageIndex = GetAssociatedFileIconIndex(Application.StartupPath & "\Error.ico", False) : statusItem.ForeColor = System.Drawing.Color.Red
+      Case 2 : statusItem.ImageIndex = GetAssociatedFileIconIndex(Application.StartupPath & "\Warning.ico", False) : statusItem.ForeColor = System.Drawing.Color.Purple
+    End Select
+    statusSubItem = statusItem.SubItems.Add("")
+    statusItem.SubItems.Add(file)
+    statusItem.EnsureVisible()
+    Application.DoEvents()
+  End Sub
+
+  Private Sub UpdateAction(ByVal action As String, ByVal icon As Int32)
+    statusItem.Text = action
+    Select Case icon
+      Case 0 : statusItem.ImageIndex = GetAssociatedFileIconIndex(Application.StartupPath & "\Info.ico", False) : statusItem.ForeColor = System.Drawing.Color.Blue
+      Case 1 : statusItem.ImageIndex = GetAssociatedFileIconIndex(Application.StartupPath & "\Error.ico", False) : statusItem.ForeColor = System.Drawing.Color.Red
+      Case 2 : statusItem.ImageIndex = GetAssociatedFileIconIndex(Application.StartupPath & "\Warning.ico", False) : statusItem.ForeColor = System.Drawing.Color.Purple
+    End Select
+    Application.DoEvents()
+  End Sub
+
+  Private Sub UpdateStatus(ByVal status As String)
+    statusSubItem.Text = status
+    Application.DoEvents()
+  End Sub
+#End Region
+
+#Region " Buttons "
+  Private Sub btnDeleteCancel_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnDeleteCancel.Click
+    If MessageBox.Show("Are you sure you want to cancel?", _
+      "Cancel", MessageBoxButtons.YesNo, MessageBoxIcon.Question) = DialogResult.Yes Then cancel = True Else Return
+    Me.Close()
+  End Sub
+
+  Private Sub btnDeletePrevious_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnDeletePrevious.Click
+    SetBanner(1, "Select the files to " & action & "...")
+    grpDelete.Visible = False
+    grpFiles.Visible = True
+    grpFileInformation.Visible = True
+    Me.AcceptButton = btnFilesNext
+    btnFilesNext.Focus()
+    Me.CancelButton = btnFilesCancel
+  End Sub
+
+  Private Sub btnDeleteNext_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnDeleteNext.Click
+    grpFileInformation.Visible = True
+    grpProgress.Visible = True
+    grpDelete.Visible = False
+    SetBanner(3, "Click 'Finish' to start " & action.Substring(0, action.Length - 1) & "ion...")
+    Me.AcceptButton = btnProgressFinish
+    btnProgressFinish.Focus()
+    Me.CancelButton = btnProgressCancel
+  End Sub
+#End Region
+
+#Region " Settings "
+  Private Sub SaveSettings(ByVal parent As Control)
+    parent.Enabled = True
+    Select Case parent.GetType.ToString
+      Case "TormeRix.FileBarricader2004.frmMain"
+        Try
+          With DirectCast(parent, Form)
+            WriteUserRegValue(AppRegKey & "\Settings\" & .Name, "WindowState", CType(.WindowState, Int32).ToString)
+            If .WindowState = FormWindowState.Normal Then
+              WriteUserRegValue(AppRegKey & "\Settings\" & .Name, "Width", .Width.ToString)
+              WriteUserRegValue(AppRegKey & "\Settings\" & .Name, "Height", .Height.ToString)
+              WriteUserRegValue(AppRegKey & "\Settings\" & .Name, "Top", .Top.ToString)
+              WriteUserRegValue(AppRegKey & "\Settings\" & .Name, "Left", .Left.ToString)
+            End If
+          End With
+        Catch ex As Exception
+        End Try
+      Case "System.Windows.Forms.CheckBox"
+        Try
+          With DirectCast(parent, CheckBox)
+            WriteUserRegValue(AppRegKey & "\Settings\" & .Name, "Checked", .Checked.ToString)
+          End With
+        Catch ex As Exception
+        End Try
+      Case "System.Windows.Forms.RadioButton"
+        Try
+          With DirectCast(parent, RadioButton)
+            WriteUserRegValue(AppRegKey & "\Settings\" & .Name, "Checked", .Checked.ToString)
+          End With
+        Catch ex As Exception
+        End Try
+      Case "System.Windows.Forms.ListView"
+        Try
+          With DirectCast(parent, ListView)
+            For Each columnHead As ColumnHeader In .Columns
+              WriteUserRegValue(AppRegKey & "\Settings\" & .Name & "\Columns\" & columnHead.Index, "Width", columnHead.Width.ToString)
+            Next
+          End With
+        Catch ex As Exception
+        End Try
+      Case "System.Windows.Forms.ComboBox"
+        Try
+          If action = "delete" Then
+            WriteUserRegValue(AppRegKey & "\Settings\cmbBufferSize", "Text", cmbDeleteBufferSize.SelectedItem.ToString)
+          Else
+            WriteUserRegValue(AppRegKey & "\Settings\cmbBufferSize", "Text", cmbSecurityBufferSize.SelectedItem.ToString)
+          End If
+        Catch ex As Exception
+        End Try
+    End Select
+    For Each ctrl As Control In parent.Controls
+      SaveSettings(ctrl)
+    Next
+  End Sub
+#End Region
+End Class

@@ -1,0 +1,5 @@
+Namespace TormeRix.ShellExtensions
+Namespace ComDefs
+
+End Namespace
+End Namespace
