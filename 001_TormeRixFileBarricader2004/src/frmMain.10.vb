@@ -304,7 +304,7 @@ Partial Public Class frmMain
         End If
     End Sub
 
-    Private Sub btnSecurityNext_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub btnSecurityNext_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnSecurityNext.Click
         grpFileInformation.Visible = True
         grpProgress.Visible = True
         grpSecurity.Visible = False

@@ -327,7 +327,7 @@ Partial Public Class frmMain
 #End Region
 
 #Region " Buttons "
-  Private Sub btnDeleteCancel_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnDeleteCancel.Click
+  Private Sub btnDeleteCancel_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnDeleteCancel.Click, btnFilesCancel.Click, btnSecurityCancel.Click
     If MessageBox.Show("Are you sure you want to cancel?", _
       "Cancel", MessageBoxButtons.YesNo, MessageBoxIcon.Question) = DialogResult.Yes Then cancel = True Else Return
     Me.Close()

@@ -64,8 +64,10 @@ Partial Public Class frmMain
                     ' Every combo box reads the single cmbBufferSize key. This suits the two
                     ' buffer-size boxes, which mirror each other anyway.
                     cmb.SelectedItem = ReadUserRegValue(AppRegKey & "\Settings\cmbBufferSize", "Text")
+                    ' A missing value reads as "", which selects nothing; the encryption loops
+                    ' need a buffer, so that takes the "32" default too.
+                    If cmb.SelectedIndex = -1 Then cmb.SelectedItem = "32"
                 Catch ex As Exception
-                    ' The "32" default applies only when the read throws.
                     Dim cmb As ComboBox = parent
                     cmb.SelectedItem = "32"
                 End Try
@@ -77,7 +79,7 @@ Partial Public Class frmMain
         Next
     End Sub
 
-    Private Sub frmMain_Closing(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs)
+    Private Sub frmMain_Closing(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles MyBase.Closing
         SaveSettings(Me)
         ' The Files key is cleared on close, so the chosen files are not carried into the next
         ' run.
@@ -195,7 +197,7 @@ Partial Public Class frmMain
         fbd = Nothing
     End Sub
 
-    Private Sub tvwFiles_KeyUp(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs)
+    Private Sub tvwFiles_KeyUp(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles tvwFiles.KeyUp
         If e.KeyCode = Keys.Delete Then
             ' Only top-level nodes, which stand for entries in arguments, can be removed.
             If tvwFiles.SelectedNode IsNot Nothing AndAlso tvwFiles.SelectedNode.Parent Is Nothing Then
@@ -208,7 +210,7 @@ Partial Public Class frmMain
         End If
     End Sub
 
-    Private Sub frmMain_GotFocus(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub frmMain_GotFocus(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.GotFocus
         If fileName <> "" Then GetInformation()
     End Sub
 #End Region

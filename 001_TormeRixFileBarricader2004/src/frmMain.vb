@@ -4,6 +4,26 @@ Partial Public Class frmMain
 
 #Region " Windows Form Designer generated code "
 
+    Public Sub New()
+        MyBase.New()
+
+        'This call is required by the Windows Form Designer.
+        InitializeComponent()
+
+    End Sub
+
+    'Form overrides dispose to clean up the component list.
+    Protected Overloads Overrides Sub Dispose(ByVal disposing As Boolean)
+        If disposing Then
+            If Not (components Is Nothing) Then
+                components.Dispose()
+            End If
+        End If
+        MyBase.Dispose(disposing)
+    End Sub
+
+    'Required by the Windows Form Designer
+    Private components As System.ComponentModel.IContainer
 
     ''' <summary>
     ''' The Windows Forms designer maintains these fields and may overwrite hand edits here when the
@@ -75,6 +95,16 @@ Partial Public Class frmMain
     Friend WithEvents lblFileSystem As System.Windows.Forms.Label
     Friend WithEvents btnAddFiles As System.Windows.Forms.Button
     Friend WithEvents btnAddFolders As System.Windows.Forms.Button
+    Friend WithEvents picBanner As System.Windows.Forms.PictureBox
+    Friend WithEvents GroupBox3 As System.Windows.Forms.GroupBox
+    Friend WithEvents btnSecurityPrevious As System.Windows.Forms.Button
+    Friend WithEvents txtPasswordConfirm As System.Windows.Forms.TextBox
+    Friend WithEvents Label1 As System.Windows.Forms.Label
+    Friend WithEvents Label2 As System.Windows.Forms.Label
+    Friend WithEvents rbn256Bit As System.Windows.Forms.RadioButton
+    Friend WithEvents rbn192Bit As System.Windows.Forms.RadioButton
+    Friend WithEvents rbn128Bit As System.Windows.Forms.RadioButton
+    Friend WithEvents rbn64Bit As System.Windows.Forms.RadioButton
 #End Region
 
 

@@ -30,6 +30,7 @@ Friend Module modAPI
         FILE_SHARE_READ = &H1
         FILE_SHARE_WRITE = &H2
         FILE_SHARE_DELETE = &H4
+        ReadWrite = FILE_SHARE_READ Or FILE_SHARE_WRITE
     End Enum
 
     Public Enum CreationDisposition As Integer

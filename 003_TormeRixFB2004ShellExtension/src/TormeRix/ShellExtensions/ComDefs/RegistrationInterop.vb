@@ -5,7 +5,7 @@ Namespace TormeRix.ShellExtensions.ComDefs
 ''' Fields stay in native order because the structure is marshalled sequentially. cbSize must hold
 ''' its marshalled size.
 ''' </summary>
-<EditorBrowsableAttribute(EditorBrowsableState.Never)> Structure CMINVOKECOMMANDINFO
+<EditorBrowsableAttribute(EditorBrowsableState.Never)> Public Structure CMINVOKECOMMANDINFO
     Public cbSize As Integer
     Public fMask As InvokeCommandMask
     Public hwnd As System.IntPtr
@@ -17,7 +17,7 @@ Namespace TormeRix.ShellExtensions.ComDefs
     Public hIcon As IntPtr
 End Structure
 
-<EditorBrowsableAttribute(EditorBrowsableState.Never)> Enum DATADIR As Integer
+<EditorBrowsableAttribute(EditorBrowsableState.Never)> Public Enum DATADIR As Integer
     DATADIR_GET = 1
     DATADIR_SET = 2
 End Enum

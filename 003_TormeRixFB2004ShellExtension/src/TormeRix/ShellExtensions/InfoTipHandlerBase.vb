@@ -3,6 +3,7 @@ Imports System.Runtime.InteropServices
 Imports System.Drawing
 Imports TormeRix.ShellExtensions.ComDefs
 
+Namespace TormeRix.ShellExtensions
 
 ' <summary>
 ' Base class for Infotip Handler derived classes
@@ -126,3 +127,4 @@ Public MustInherit Class InfoTipHandlerBase
         Common.UnregisterExtension(t, "{00021500-0000-0000-C000-000000000046}")
     End Sub ' ComUnreg
 End Class ' InfoTipHandlerBase
+End Namespace

@@ -1,0 +1,179 @@
+Imports System.Security.Cryptography
+Imports System.IO
+Imports System.Text
+
+Partial Public Class frmMain
+    Inherits System.Windows.Forms.Form
+
+#Region " Encrypt DES "
+
+    Private Sub EncryptDes()
+        success = False
+
+        fileStartTime = Now
+        des = New DESCryptoServiceProvider
+        Dim fi As New FileInfo(fileName)
+        Dim fiName As String = fi.Name
+        fi = Nothing
+        AddAction("Encrypting " & fiName & " with DES:", 0, fileName)
+
+        If File.Exists(fileName & ".fbx") AndAlso overwriteNone Then
+            UpdateAction("Encrypting " & fiName & " with DES:", 1)
+            fileEndTime = Now
+            UpdateStatus("Overwriting not allowed! " & fileEndTime.Subtract(fileStartTime).ToString)
+            Exit Sub
+        End If
+
+        If File.Exists(fileName & ".fbx") AndAlso Not overwriteAll Then
+            Dim messageBox As New frmDialog("The file '" & fiName & ".fbx' already exists. Do you want to overwrite it?", "Overwrite")
+            messageBox.ShowDialog()
+            Dim mbResult As frmDialog.TheDialogResult = messageBox.Result
+            messageBox.Dispose()
+            Select Case mbResult
+                Case frmDialog.TheDialogResult.All
+                    overwriteAll = True
+                Case frmDialog.TheDialogResult.Yes
+                Case frmDialog.TheDialogResult.No
+                    UpdateAction("Encrypting " & fiName & " with DES:", 1)
+                    fileEndTime = Now
+                    UpdateStatus("Overwriting not allowed! " & fileEndTime.Subtract(fileStartTime).ToString)
+                    Exit Sub
+                Case frmDialog.TheDialogResult.None
+                    overwriteNone = True
+                    UpdateAction("Encrypting " & fiName & " with DES:", 1)
+                    fileEndTime = Now
+                    UpdateStatus("Overwriting not allowed! " & fileEndTime.Subtract(fileStartTime).ToString)
+                    Exit Sub
+            End Select
+        End If
+
+        'begin encrypting
+        Array.Copy(password, key, key.Length) ' Set key to des Key
+        des.Key = key
+
+        des.GenerateIV() ' This needs to be done for each file!!! This generates a new IV for each file.
+        Dim algInfo As String = HashSHA512ToBase64String(txtPassword.Text)
+        algInfo = HashSHA512ToBase64String(algInfo & Convert.ToBase64String(des.IV))
+        algInfo &= Convert.ToBase64String(des.IV) & "            " & cryptUsed & strengthUsed
+
+        Try
+            inStream = New FileStream(fileName, FileMode.Open, FileAccess.Read)
+        Catch ex As Exception
+            UpdateAction("Encrypting " & fiName & " with DES:", 1)
+            fileEndTime = Now
+            UpdateStatus("Unable to open file for reading! " & ex.Message & " - " & fileEndTime.Subtract(fileStartTime).ToString)
+            Exit Sub
+        End Try
+        totalFileLength = inStream.Length
+        Try
+            outStream = New FileStream(fileName & ".fbx", FileMode.Create, FileAccess.Write)
+        Catch exa As Exception
+            inStream.Close()
+            UpdateAction("Encrypting " & fiName & " with DES:", 1)
+            fileEndTime = Now
+            UpdateStatus("Unable to create output file! " & exa.Message & " - " & fileEndTime.Subtract(fileStartTime).ToString)
+            Exit Sub
+        End Try
+        totalBytesWritten = Encoding.ASCII.GetBytes(algInfo).Length
+        totalFileLength += totalBytesWritten
+        outStream.SetLength(0)
+        outStream.Write(Encoding.ASCII.GetBytes(algInfo), 0, Encoding.ASCII.GetBytes(algInfo).Length)
+
+        Try
+            encStream = New CryptoStream(outStream, des.CreateEncryptor, CryptoStreamMode.Write)
+        Catch exb As Exception
+            outStream.Close()
+            inStream.Close()
+            UpdateAction("Encrypting " & fiName & " with DES:", 1)
+            fileEndTime = Now
+            UpdateStatus("Unable to create encryption stream! " & exb.Message & " - " & fileEndTime.Subtract(fileStartTime).ToString)
+            Exit Sub
+        End Try
+
+        If storage.Length - 1 <> ((CInt(cmbSecurityBufferSize.SelectedItem) * 1024) - 1) Then
+            ReDim storage((CInt(cmbSecurityBufferSize.SelectedItem) * 1024) - 1)
+        End If
+
+        If totalFileLength > Integer.MaxValue Then 'greater than 2 GB
+            pgbFile.Maximum = totalFileLength / 1024
+        Else
+            pgbFile.Maximum = totalFileLength
+        End If
+        Do While totalBytesWritten < totalFileLength
+            packageSize = inStream.Read(storage, 0, storage.Length)
+
+            encStream.Write(storage, 0, packageSize)
+
+            totalBytesWritten += packageSize
+            allBytesWritten += packageSize
+            If totalFileLength > Integer.MaxValue Then 'greater than 2 GB
+                pgbFile.Value = totalBytesWritten / 1024
+            Else
+                pgbFile.Value = totalBytesWritten
+            End If
+            If allFilesLength > Integer.MaxValue Then 'greater than 2 GB
+                pgbFiles.Value = allBytesWritten / 1024
+            Else
+                pgbFiles.Value = allBytesWritten
+            End If
+            fileEndTime = Now
+            kiloBytesPerSecond = totalBytesWritten / 1024 / fileEndTime.Subtract(fileStartTime).TotalSeconds
+            kiloBytesPerSecond = Math.Round(kiloBytesPerSecond, 2)
+            If kiloBytesPerSecond = 0 Then kiloBytesPerSecond = 1
+            timeLeft = TimeSpan.FromSeconds(Math.Round(((totalFileLength - totalBytesWritten) / 1024) / kiloBytesPerSecond))
+            If totalFileLength <= 1024 Then
+                lblFileProgress.Text = "Encrypting " & fiName & ". " & totalBytesWritten & " of " & totalFileLength & " bytes done (" & (totalBytesWritten / totalFileLength * 100).ToString("##0.00") & " %) @ " & kiloBytesPerSecond.ToString("#,##0.00") & " KB/s - Time left: " & timeLeft.ToString.Substring(0, 8) & "."
+            ElseIf totalFileLength / 1024 <= 1024 Then
+                lblFileProgress.Text = "Encrypting " & fiName & ". " & (totalBytesWritten / 1024).ToString("#,##0.00") & " of " & (totalFileLength / 1024).ToString("#,##0.00") & " KB done (" & (totalBytesWritten / totalFileLength * 100).ToString("##0.00") & " %) @ " & kiloBytesPerSecond.ToString("#,##0.00") & " KB/s - Time left: " & timeLeft.ToString.Substring(0, 8) & "."
+            ElseIf totalFileLength / 1024 / 1024 <= 1024 Then
+                lblFileProgress.Text = "Encrypting " & fiName & ". " & (totalBytesWritten / 1024 / 1024).ToString("#,##0.00") & " of " & (totalFileLength / 1024 / 1024).ToString("#,##0.00") & " MB done (" & (totalBytesWritten / totalFileLength * 100).ToString("##0.00") & " %) @ " & kiloBytesPerSecond.ToString("#,##0.00") & " KB/s - Time left: " & timeLeft.ToString.Substring(0, 8) & "."
+            ElseIf totalFileLength / 1024 / 1024 / 1024 <= 1024 Then
+                lblFileProgress.Text = "Encrypting " & fiName & ". " & (totalBytesWritten / 1024 / 1024 / 1024).ToString("#,##0.00") & " of " & (totalFileLength / 1024 / 1024 / 1024).ToString("#,##0.00") & " GB done (" & (totalBytesWritten / totalFileLength * 100).ToString("##0.00") & " %) @ " & kiloBytesPerSecond.ToString("#,##0.00") & " KB/s - Time left: " & timeLeft.ToString.Substring(0, 8) & "."
+            End If
+            Dim processTime As TimeSpan = fileEndTime.Subtract(processStartTime)
+            kiloBytesPerSecond = allBytesWritten / 1024 / processTime.TotalSeconds
+            kiloBytesPerSecond = Math.Round(kiloBytesPerSecond, 2)
+            If kiloBytesPerSecond = 0 Then kiloBytesPerSecond = 1
+            timeLeft = TimeSpan.FromSeconds(Math.Round(((allFilesLength - allBytesWritten) / 1024) / kiloBytesPerSecond))
+            If allFilesLength <= 1024 Then
+                lblFilesProgress.Text = allBytesWritten & " of " & allFilesLength & " total bytes done (" & (allBytesWritten / allFilesLength * 100).ToString("##0.00") & " %) @ " & kiloBytesPerSecond.ToString("#,##0.00") & " KB/s - Time left: " & timeLeft.ToString.Substring(0, 8) & ". "
+            ElseIf allFilesLength / 1024 <= 1024 Then
+                lblFilesProgress.Text = (allBytesWritten / 1024).ToString("#,##0.00") & " of " & (allFilesLength / 1024).ToString("#,##0.00") & " total KB done (" & (allBytesWritten / allFilesLength * 100).ToString("##0.00") & " %) @ " & kiloBytesPerSecond.ToString("#,##0.00") & " KB/s - Time left: " & timeLeft.ToString.Substring(0, 8) & ". "
+            ElseIf allFilesLength / 1024 / 1024 <= 1024 Then
+                lblFilesProgress.Text = (allBytesWritten / 1024 / 1024).ToString("#,##0.00") & " of " & (allFilesLength / 1024 / 1024).ToString("#,##0.00") & " total MB done (" & (allBytesWritten / allFilesLength * 100).ToString("##0.00") & " %) @ " & kiloBytesPerSecond.ToString("#,##0.00") & " KB/s - Time left: " & timeLeft.ToString.Substring(0, 8) & ". "
+            ElseIf allFilesLength / 1024 / 1024 / 1024 <= 1024 Then
+                lblFilesProgress.Text = (allBytesWritten / 1024 / 1024 / 1024).ToString("#,##0.00") & " of " & (allFilesLength / 1024 / 1024 / 1024).ToString("#,##0.00") & " total GB done (" & (allBytesWritten / allFilesLength * 100).ToString("##0.00") & " %) @ " & kiloBytesPerSecond.ToString("#,##0.00") & " KB/s - Time left: " & timeLeft.ToString.Substring(0, 8) & ". "
+            End If
+            If cancel Then
+                Try
+                    encStream.Close()
+                Catch
+                End Try
+                outStream.Close()
+                inStream.Close()
+                des.Clear()
+                fileName &= ".fbx"
+                UpdateAction("Encrypting " & fiName & " with DES:", 1)
+                fileEndTime = Now
+                UpdateStatus("Cancelled! " & fileEndTime.Subtract(fileStartTime).ToString)
+                DeleteFile()
+                Exit Sub
+            End If
+            Application.DoEvents()
+        Loop
+
+        encStream.FlushFinalBlock()
+        encStream.Close()
+        outStream.Close()
+        inStream.Close()
+        des.Clear()
+
+        fileEndTime = Now
+        UpdateStatus("Done! " & fileEndTime.Subtract(fileStartTime).ToString)
+
+        success = True
+    End Sub
+
+#End Region
+
+End Class
