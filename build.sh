@@ -11,6 +11,7 @@ missing=""
 command -v mono >/dev/null || missing="$missing mono-complete"
 command -v xvfb-run >/dev/null || missing="$missing xvfb xauth"
 command -v gcc >/dev/null || missing="$missing gcc"
+command -v xdotool >/dev/null || missing="$missing xdotool"
 if [ -n "$missing" ]; then
     apt-get update -qq
     DEBIAN_FRONTEND=noninteractive apt-get install -y -qq $missing >/dev/null
@@ -32,6 +33,9 @@ dotnet build tests/FileBarricaderTests.vbproj -nologo -v quiet -clp:ErrorsOnly
 
 if [ "${1:-}" = "test" ]; then
     export MONO_IOMAP=all
+    # The tests' registry (Mono keeps HKEY_CURRENT_USER under ~/.mono) is their own.
+    rm -rf bin/home && mkdir -p bin/home/.mono && cp ~/.mono/config bin/home/.mono/
+    export HOME="$top/bin/home"
     set +e
     xvfb-run -a -s "-screen 0 1280x1024x24" mono bin/xunit.console.exe bin/FileBarricaderTests.dll -noappdomain -parallel none | tee bin/test.log
     status=${PIPESTATUS[0]}

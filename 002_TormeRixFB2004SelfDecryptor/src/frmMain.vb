@@ -51,6 +51,8 @@ Public Class frmMain
             Me.Enabled = False
             Dim frmCrypto As New frmDecrypt(strPassword, HashSHA512ToByteArray(Me.txtPassword.Text), Me.chkOpen.Checked)
             frmCrypto.ShowDialog()
+            ' Mono does not close a disabled form, so the form is enabled again to close.
+            Me.Enabled = True
             Me.Close()
         End If
 
