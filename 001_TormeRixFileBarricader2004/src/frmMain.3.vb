@@ -19,17 +19,30 @@ Partial Public Class frmMain
 
 #Region "          Encrypt "
     Private Sub EncryptRC2()
+        rc2 = New RC2CryptoServiceProvider
+        EncryptWith(rc2, "RC2")
+    End Sub
+
+    Private Sub EncryptDes()
+        des = New DESCryptoServiceProvider
+        EncryptWith(des, "DES")
+    End Sub
+
+    ''' <summary>
+    ''' Encrypts fileName with the provider, whose IV is 8 bytes (12 Base64 characters, padded to
+    ''' 24 in the header). EncryptRC2 and EncryptDes share it.
+    ''' </summary>
+    Private Sub EncryptWith(ByVal provider As SymmetricAlgorithm, ByVal algorithmName As String)
         success = False
 
         fileStartTime = Now
-        rc2 = New RC2CryptoServiceProvider
         Dim fi As New FileInfo(fileName)
         Dim fiName As String = fi.Name
         fi = Nothing
-        AddAction("Encrypting " & fiName & " with RC2:", 0, fileName)
+        AddAction("Encrypting " & fiName & " with " & algorithmName & ":", 0, fileName)
 
         If File.Exists(fileName & ".fbx") AndAlso overwriteNone Then
-            UpdateAction("Encrypting " & fiName & " with RC2:", 1)
+            UpdateAction("Encrypting " & fiName & " with " & algorithmName & ":", 1)
             fileEndTime = Now
             UpdateStatus("Overwriting not allowed! " & fileEndTime.Subtract(fileStartTime).ToString)
             Exit Sub
@@ -45,13 +58,13 @@ Partial Public Class frmMain
                     overwriteAll = True
                 Case frmDialog.TheDialogResult.Yes
                 Case frmDialog.TheDialogResult.No
-                    UpdateAction("Encrypting " & fiName & " with RC2:", 1)
+                    UpdateAction("Encrypting " & fiName & " with " & algorithmName & ":", 1)
                     fileEndTime = Now
                     UpdateStatus("Overwriting not allowed! " & fileEndTime.Subtract(fileStartTime).ToString)
                     Exit Sub
                 Case frmDialog.TheDialogResult.None
                     overwriteNone = True
-                    UpdateAction("Encrypting " & fiName & " with RC2:", 1)
+                    UpdateAction("Encrypting " & fiName & " with " & algorithmName & ":", 1)
                     fileEndTime = Now
                     UpdateStatus("Overwriting not allowed! " & fileEndTime.Subtract(fileStartTime).ToString)
                     Exit Sub
@@ -59,18 +72,18 @@ Partial Public Class frmMain
         End If
 
         'begin encrypting
-        Array.Copy(password, key, key.Length) ' Set key to rc2 Key
-        rc2.Key = key
+        Array.Copy(password, key, key.Length) ' Set key to the provider's Key
+        provider.Key = key
 
-        rc2.GenerateIV() ' This needs to be done for each file!!! This generates a new IV for each file.
+        provider.GenerateIV() ' This needs to be done for each file!!! This generates a new IV for each file.
         Dim algInfo As String = HashSHA512ToBase64String(txtPassword.Text)
-        algInfo = HashSHA512ToBase64String(algInfo & Convert.ToBase64String(rc2.IV))
-        algInfo &= Convert.ToBase64String(rc2.IV) & "            " & cryptUsed & strengthUsed
+        algInfo = HashSHA512ToBase64String(algInfo & Convert.ToBase64String(provider.IV))
+        algInfo &= Convert.ToBase64String(provider.IV) & "            " & cryptUsed & strengthUsed
 
         Try
             inStream = New FileStream(fileName, FileMode.Open, FileAccess.Read)
         Catch ex As Exception
-            UpdateAction("Encrypting " & fiName & " with RC2:", 1)
+            UpdateAction("Encrypting " & fiName & " with " & algorithmName & ":", 1)
             fileEndTime = Now
             UpdateStatus("Unable to open file for reading! " & ex.Message & " - " & fileEndTime.Subtract(fileStartTime).ToString)
             Exit Sub
@@ -80,7 +93,7 @@ Partial Public Class frmMain
             outStream = New FileStream(fileName & ".fbx", FileMode.Create, FileAccess.Write)
         Catch exa As Exception
             inStream.Close()
-            UpdateAction("Encrypting " & fiName & " with RC2:", 1)
+            UpdateAction("Encrypting " & fiName & " with " & algorithmName & ":", 1)
             fileEndTime = Now
             UpdateStatus("Unable to create output file! " & exa.Message & " - " & fileEndTime.Subtract(fileStartTime).ToString)
             Exit Sub
@@ -91,11 +104,11 @@ Partial Public Class frmMain
         outStream.Write(Encoding.ASCII.GetBytes(algInfo), 0, Encoding.ASCII.GetBytes(algInfo).Length)
 
         Try
-            encStream = New CryptoStream(outStream, rc2.CreateEncryptor, CryptoStreamMode.Write)
+            encStream = New CryptoStream(outStream, provider.CreateEncryptor, CryptoStreamMode.Write)
         Catch exb As Exception
             outStream.Close()
             inStream.Close()
-            UpdateAction("Encrypting " & fiName & " with RC2:", 1)
+            UpdateAction("Encrypting " & fiName & " with " & algorithmName & ":", 1)
             fileEndTime = Now
             UpdateStatus("Unable to create encryption stream! " & exb.Message & " - " & fileEndTime.Subtract(fileStartTime).ToString)
             Exit Sub
@@ -162,9 +175,9 @@ Partial Public Class frmMain
                 End Try
                 outStream.Close()
                 inStream.Close()
-                rc2.Clear()
+                provider.Clear()
                 fileName &= ".fbx"
-                UpdateAction("Encrypting " & fiName & " with RC2:", 1)
+                UpdateAction("Encrypting " & fiName & " with " & algorithmName & ":", 1)
                 fileEndTime = Now
                 UpdateStatus("Cancelled! " & fileEndTime.Subtract(fileStartTime).ToString)
                 DeleteFile()
@@ -177,7 +190,7 @@ Partial Public Class frmMain
         encStream.Close()
         outStream.Close()
         inStream.Close()
-        rc2.Clear()
+        provider.Clear()
 
         fileEndTime = Now
         UpdateStatus("Done! " & fileEndTime.Subtract(fileStartTime).ToString)
