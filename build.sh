@@ -37,7 +37,7 @@ if [ "${1:-}" = "test" ]; then
     rm -rf bin/home && mkdir -p bin/home/.mono && cp ~/.mono/config bin/home/.mono/
     export HOME="$top/bin/home"
     set +e
-    xvfb-run -a -s "-screen 0 1280x1024x24" mono bin/xunit.console.exe bin/FileBarricaderTests.dll -noappdomain -parallel none | tee bin/test.log
+    xvfb-run -a -s "-screen 0 1280x1024x24 -noreset" mono bin/xunit.console.exe bin/FileBarricaderTests.dll -noappdomain -parallel none | tee bin/test.log
     status=${PIPESTATUS[0]}
     set -e
     total=$(sed -n 's/.*Total: \([0-9]*\),.*/\1/p' bin/test.log | tail -1)

@@ -28,9 +28,9 @@ Public Class frmSelfDecryptor
 
 #Region " Public Part - Form Icon "
     Private Sub frmSelfDecryptor_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
-        ' BeginInvoke runs CreateSelfDecryptor on a thread-pool thread, so Load returns and the
-        ' dialog shows while copying.
-        createDelegate.BeginInvoke(Nothing, Nothing)
+        ' BeginInvoke runs CreateSelfDecryptor once the dialog shows, on the form's own thread, so
+        ' Load returns first; the copy loops keep the dialog painted and Cancel heard.
+        Me.BeginInvoke(createDelegate)
     End Sub
 #End Region
 
@@ -85,6 +85,7 @@ Public Class frmSelfDecryptor
             End If
             ' E.g. 16,384 of 65,536 bytes shows "25.00 %".
             lblProgress.Text = "Adding EXE file: " & (lSize / srcEXE.Length * 100).ToString("##0.00") & " %"
+            Application.DoEvents()
             If cancel Then
                 srcEXE.Close()
                 srcFBX.Close()
@@ -115,6 +116,7 @@ Public Class frmSelfDecryptor
                 pgbProgress.Value = CInt(lSize)
             End If
             lblProgress.Text = "Adding FBX file: " & (lSize / srcFBX.Length * 100).ToString("##0.00") & " %"
+            Application.DoEvents()
             If cancel Then
                 srcEXE.Close()
                 srcFBX.Close()
