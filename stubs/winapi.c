@@ -105,27 +105,26 @@ static void to_unix_path(const char *in, char *out, size_t size)
 /* ---- kernel32: volumes ---- */
 
 /* The mount that holds path: the longest mount point that is a prefix of it. */
-static int find_mount(const char *name, struct mntent *found, char *buffer, int size)
+struct mount { char fsname[4096], dir[4096], type[256]; };
+
+static int find_mount(const char *name, struct mount *found)
 {
     char path[4096];
     size_t best = 0;
-    struct mntent entry, *m;
+    struct mntent *m;
     FILE *mounts = setmntent("/proc/self/mounts", "r");
     int ok = 0;
     to_unix_path(name, path, sizeof path);
     if (!mounts)
         return 0;
-    while ((m = getmntent_r(mounts, &entry, buffer, size / 2)) != NULL) {
+    while ((m = getmntent(mounts)) != NULL) {
         size_t n = strlen(m->mnt_dir);
         if (strncmp(path, m->mnt_dir, n) == 0 && (n == 1 || path[n] == 0 || path[n] == '/')
             && n >= best) {
             best = n;
-            memcpy(buffer + size / 2, buffer, size / 2);
-            *found = *m;
-            found->mnt_fsname += size / 2;
-            found->mnt_dir += size / 2;
-            found->mnt_type += size / 2;
-            found->mnt_opts += size / 2;
+            snprintf(found->fsname, sizeof found->fsname, "%s", m->mnt_fsname);
+            snprintf(found->dir, sizeof found->dir, "%s", m->mnt_dir);
+            snprintf(found->type, sizeof found->type, "%s", m->mnt_type);
             ok = 1;
         }
     }
@@ -137,18 +136,17 @@ int64_t GetVolumeInformation(const char *root, char *volume_name, uint32_t volum
                              uint32_t *serial, uint32_t *max_component, uint32_t *fs_flags,
                              char *fs_name, uint32_t fs_size)
 {
-    char buffer[8192];
-    struct mntent mount;
+    struct mount mount;
     struct statvfs vfs;
     struct stat st;
-    if (!find_mount(root, &mount, buffer, sizeof buffer) || statvfs(mount.mnt_dir, &vfs) != 0)
+    if (!find_mount(root, &mount) || statvfs(mount.dir, &vfs) != 0)
         return 0;
     if (volume_name && volume_size)
-        snprintf(volume_name, volume_size, "%s", mount.mnt_fsname);
+        snprintf(volume_name, volume_size, "%s", mount.fsname);
     if (fs_name && fs_size)
-        snprintf(fs_name, fs_size, "%s", mount.mnt_type);
+        snprintf(fs_name, fs_size, "%s", mount.type);
     if (serial)
-        *serial = stat(mount.mnt_dir, &st) == 0 ? (uint32_t)st.st_dev : 0;
+        *serial = stat(mount.dir, &st) == 0 ? (uint32_t)st.st_dev : 0;
     if (max_component)
         *max_component = (uint32_t)vfs.f_namemax;
     if (fs_flags)
@@ -158,16 +156,15 @@ int64_t GetVolumeInformation(const char *root, char *volume_name, uint32_t volum
 
 int GetDriveType(const char *root)
 {
-    char buffer[8192];
-    struct mntent mount;
+    struct mount mount;
     struct statvfs vfs;
-    if (!find_mount(root, &mount, buffer, sizeof buffer) || statvfs(mount.mnt_dir, &vfs) != 0)
+    if (!find_mount(root, &mount) || statvfs(mount.dir, &vfs) != 0)
         return 1; /* DRIVE_NO_ROOT_DIR */
     if (vfs.f_flag & ST_RDONLY)
         return 5; /* DRIVE_CDROM: a medium that can't be written */
-    if (!strcmp(mount.mnt_type, "tmpfs") || !strcmp(mount.mnt_type, "ramfs"))
+    if (!strcmp(mount.type, "tmpfs") || !strcmp(mount.type, "ramfs"))
         return 6; /* DRIVE_RAMDISK */
-    if (!strncmp(mount.mnt_type, "nfs", 3) || !strcmp(mount.mnt_type, "cifs") || !strcmp(mount.mnt_type, "smb3"))
+    if (!strncmp(mount.type, "nfs", 3) || !strcmp(mount.type, "cifs") || !strcmp(mount.type, "smb3"))
         return 4; /* DRIVE_REMOTE */
     return 3; /* DRIVE_FIXED */
 }
@@ -294,49 +291,28 @@ int GetMenuStringW(struct menu *menu, unsigned item, WCHAR *text, int max, unsig
 
 /* ---- shell32, ole32: the selection Explorer hands over ---- */
 
-/* A CF_HDROP block: DROPFILES (pFiles, pt, fNC, fWide) and then the paths, each ending with a
- * null, the list ending with another. The handle is the block itself (fixed memory). */
+/* A CF_HDROP block: DROPFILES (pFiles, pt, fNC, fWide) and then the wide paths, each ending
+ * with a null, the list ending with another. The handle is the block itself (fixed memory).
+ * Explorer hands wide paths only; a block of narrow ones holds none here. */
 struct dropfiles { uint32_t files; int32_t x, y; BOOL nc, wide; };
 
 unsigned DragQueryFileW(void *drop, unsigned index, WCHAR *file, unsigned max)
 {
     const struct dropfiles *header = drop;
-    const char *list = (const char *)drop + header->files;
+    const WCHAR *name = (const WCHAR *)((const char *)drop + header->files);
     unsigned count = 0;
     size_t n;
-    for (;;) {
-        if (header->wide) {
-            const WCHAR *name = (const WCHAR *)list;
-            n = wide_length(name);
-            if (n == 0)
-                break;
-            if (count == index) {
-                if (file && max) {
-                    if (n > max - 1)
-                        n = max - 1;
-                    memcpy(file, name, n * sizeof(WCHAR));
-                    file[n] = 0;
-                }
-                return (unsigned)n;
+    while (header->wide && (n = wide_length(name)) != 0) {
+        if (count == index) {
+            if (file && max) {
+                if (n > max - 1)
+                    n = max - 1;
+                memcpy(file, name, n * sizeof(WCHAR));
+                file[n] = 0;
             }
-            list += (n + 1) * sizeof(WCHAR);
-        } else {
-            n = strlen(list);
-            if (n == 0)
-                break;
-            if (count == index) {
-                size_t i;
-                if (file && max) {
-                    if (n > max - 1)
-                        n = max - 1;
-                    for (i = 0; i < n; i++)
-                        file[i] = (unsigned char)list[i];
-                    file[n] = 0;
-                }
-                return (unsigned)n;
-            }
-            list += n + 1;
+            return (unsigned)n;
         }
+        name += n + 1;
         count++;
     }
     return index == 0xFFFFFFFFu ? count : 0;
