@@ -282,8 +282,10 @@ Public Class WizardTests
         Dim data() As Byte = WriteFile(file, 8000000)
         Dim wizard As frmMain = StartWizard("encrypt", file)
         wizard.cmbSecurityBufferSize.SelectedItem = "4"
-        Dim cancelling As New Timer With {.Interval = 200}
+        ' Cancel once the encryption is under way: its file bar has moved.
+        Dim cancelling As New Timer With {.Interval = 10}
         AddHandler cancelling.Tick, Sub()
+                                        If wizard.pgbFile.Value = 0 Then Exit Sub
                                         cancelling.Stop()
                                         Answer("Yes")
                                         wizard.btnProgressCancel.PerformClick()
@@ -315,11 +317,26 @@ Public Class WizardTests
 
     <Fact> Public Sub AboutAndHelpOpenTheirDialogs()
         Dim wizard As frmMain = StartWizard("encrypt")
-        Dim titles As List(Of String) = Answer("OK", "OK")
+        ' About shows its version number in full, within its label, and closes on OK.
+        Dim product As Label = Nothing
+        Dim needed As Integer
+        Dim reading As New Timer With {.Interval = 100}
+        AddHandler reading.Tick, Sub()
+                                     Dim about As frmAbout = Application.OpenForms.OfType(Of frmAbout).FirstOrDefault
+                                     If about Is Nothing Then Exit Sub
+                                     reading.Stop()
+                                     product = about.lblProduct
+                                     needed = TextRenderer.MeasureText(product.Text, product.Font, New Drawing.Size(product.Width, 0), TextFormatFlags.WordBreak).Height
+                                     about.btnOK.PerformClick()
+                                 End Sub
+        reading.Start()
         wizard.btnAbout.PerformClick()
+        Assert.Matches("^FileBarricader 2004\r\nVersion \d+(\.\d+)+$", product.Text)
+        Assert.InRange(needed, 1, product.Height)
         ' This host hands no document to a viewer, so Help says it is unavailable.
+        Dim titles As List(Of String) = Answer("OK")
         wizard.btnHelp.PerformClick()
-        Assert.Equal({"About FileBarricader 2004", "Error"}, titles)
+        Assert.Equal({"Error"}, titles)
         wizard.Close()
     End Sub
 

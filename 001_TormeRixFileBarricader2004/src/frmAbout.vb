@@ -10,7 +10,7 @@ Public Class frmAbout
     Public Sub New()
         MyBase.New()
         InitializeComponent()
-        lblProduct.Text = "FileBarricader 2004" & vbCrLf & "Version " & Application.ProductVersion
+        lblProduct.Text = "FileBarricader 2004" & vbCrLf & "Version " & Me.ProductVersion
     End Sub
 
     Private Sub InitializeComponent()
