@@ -25,7 +25,7 @@ Public Class SelfDecryptorTests
         Return RunSd(file & ".fbx")
     End Function
 
-    Private Function RunSd(ByVal fbx As String, Optional ByVal overwrite As Boolean = False) As String
+    Private Function RunSd(ByVal fbx As String, Optional ByVal overwrite As Boolean = False, Optional ByVal ending As String = "^Done$") As String
         ' Closing the key writes it out, so the program started next reads it (Mono's registry).
         Dim files As RegistryKey = Registry.CurrentUser.CreateSubKey(AppRegKey & "\Files")
         files.SetValue(fbx, "")
@@ -35,7 +35,7 @@ Public Class SelfDecryptorTests
                 Click(WaitWindow("^Overwrite$"), 10, 10)
                 XDo("key Return")
             End If
-            Click(WaitWindow("^Done$"), 10, 10)
+            Click(WaitWindow(ending), 10, 10)
             XDo("key Return")
             Assert.True(creator.WaitForExit(30000))
         End Using
@@ -72,6 +72,15 @@ Public Class SelfDecryptorTests
             End Using
             Assert.Equal(data, IO.File.ReadAllBytes(copy.Substring(0, copy.Length - 4)))
         Next
+    End Sub
+
+    <Fact> Public Sub ATargetThatCannotBeWrittenIsReported()
+        Dim fbx As String = Path.Combine(folder, "t.fbx")
+        WriteFile(fbx, 100)
+        Directory.CreateDirectory(Path.Combine(folder, "t.exe"))
+        ' The error is shown, and the program ends once it is answered.
+        RunSd(fbx, False, "^Error$")
+        Assert.True(Directory.Exists(Path.Combine(folder, "t.exe")))
     End Sub
 
     <Fact> Public Sub AWrongPasswordIsRefusedAndCancelCloses()

@@ -217,7 +217,7 @@ Public Class WizardTests
         Assert.Equal(116 + 64, New FileInfo(files(2) & ".fbx").Length)
     End Sub
 
-    <Fact> Public Sub AWrongPasswordIsReportedAndWritesNothing()
+    <Fact> Public Sub AWrongPasswordOrADamagedFileIsReportedAndWritesNothing()
         Dim file As String = Path.Combine(folder, "a.txt")
         WriteFile(file, 1000)
         Encrypt(file)
@@ -228,6 +228,20 @@ Public Class WizardTests
         wizard.Close()
         Assert.False(IO.File.Exists(file))
         Assert.True(IO.File.Exists(file & ".fbx"))
+        ' A .fbx cut short fails on its last block: the error is reported, the partial plaintext
+        ' is removed and the .fbx is closed again.
+        Using fbx As New FileStream(file & ".fbx", FileMode.Open)
+            fbx.SetLength(fbx.Length - 1)
+        End Using
+        wizard = StartWizard("decrypt", file & ".fbx")
+        wizard.chkSecurityDelete.Checked = False
+        Finish(wizard)
+        Assert.Contains("Decrypting a.txt.fbx with Rijndael (AES): An error has occurred!", Actions(wizard))
+        Assert.Equal("Close", wizard.btnProgressFinish.Text)
+        wizard.Close()
+        Assert.Equal({file & ".fbx"}, Directory.GetFiles(folder))
+        Using unshared As New FileStream(file & ".fbx", FileMode.Open, FileAccess.ReadWrite, FileShare.None)
+        End Using
     End Sub
 
     <Fact> Public Sub AnOutputThatCannotBeCreatedKeepsTheOriginal()
@@ -275,6 +289,19 @@ Public Class WizardTests
         wizard.Close()
         Assert.False(IO.File.Exists(Path.Combine(Path.GetTempPath, name)))
         Assert.True(IO.File.Exists(file & ".fbx"))
+        ' A copy that can't be written in the temp folder leaves the .fbx as it was.
+        Dim fbx() As Byte = IO.File.ReadAllBytes(file & ".fbx")
+        Directory.CreateDirectory(Path.Combine(Path.GetTempPath, name))
+        Try
+            wizard = StartWizard("decrypt", file & ".fbx")
+            tempDecrypt = True
+            Finish(wizard)
+            Assert.Contains("Unable to create output file!", Actions(wizard))
+            wizard.Close()
+        Finally
+            Directory.Delete(Path.Combine(Path.GetTempPath, name))
+        End Try
+        Assert.Equal(fbx, IO.File.ReadAllBytes(file & ".fbx"))
     End Sub
 
     <Fact> Public Sub CancelWhileRunningStopsAfterTheCurrentBlock()
@@ -296,6 +323,14 @@ Public Class WizardTests
         wizard.Close()
         Assert.Equal({file}, Directory.GetFiles(folder))
         Assert.Equal(data, IO.File.ReadAllBytes(file))
+    End Sub
+
+    <Fact> Public Sub StringEncryptionGivesBackEveryCharacter()
+        Dim text As String = "Grüße, 世界"
+        Assert.Equal(text, DecryptDESFromBase64String(EncryptDESToBase64String(text, "pw"), "pw"))
+        Assert.Equal(text, DecryptRC2FromBase64String(EncryptRC2ToBase64String(text, "pw"), "pw"))
+        Assert.Equal(text, DecryptRijndaelFromBase64String(EncryptRijndaelToBase64String(text, "pw"), "pw"))
+        Assert.Equal(text, DecryptTripleDESFromBase64String(EncryptTripleDESToBase64String(text, "pw"), "pw"))
     End Sub
 
     <Fact> Public Sub SettingsComeBackOnTheNextStart()

@@ -68,7 +68,21 @@ Partial Public Class frmMain
                 ReDim storage(Convert.ToInt32(totalFileLength - totalBytesWritten - 1))
             End If
             randomNumberGenerator.GetNonZeroBytes(storage)
-            outStream.Write(storage, 0, storage.Length)
+            ' Flushing each block makes a failed write show here, not in the Close below.
+            Try
+                outStream.Write(storage, 0, storage.Length)
+                outStream.Flush()
+            Catch fileError As Exception
+                Try
+                    outStream.Close()
+                Catch
+                End Try
+                CloseHandle(fileHandle)
+                UpdateAction("Overwriting " & tempString & ":", 1)
+                fileEndTime = Now
+                UpdateStatus("The file could not be overwritten! " & fileError.Message & " - " & fileEndTime.Subtract(fileStartTime).ToString)
+                Exit Sub
+            End Try
             totalBytesWritten += storage.Length
             If Not cancel Then
                 allBytesWritten += storage.Length

@@ -45,7 +45,9 @@ Partial Public Class frmMain
           If cryptoAlgorithmString = "03" Then If cancel = False Then DecryptRijndael(secondRawReadBytes)
           If cryptoAlgorithmString = "04" Then If cancel = False Then DecryptTdes(secondRawReadBytes)
 
-          If tempDecrypt = True AndAlso cancel = False Then
+          ' Only a decryption that wrote the temp copy goes on to open, overwrite and delete it:
+          ' after a failed one there is no copy, and fileName can still be the .fbx itself.
+          If tempDecrypt = True AndAlso cancel = False AndAlso success = True Then
             Me.Hide()
 
             Dim openedProcess As New Process()
@@ -70,9 +72,9 @@ Partial Public Class frmMain
 
             Dim File As FileInfo = New FileInfo(fileName)
             pgbFile.Value = 0
-            pgbFile.Maximum = CType(File.Length, Int32)
+            If File.Length > 2147483647 Then pgbFile.Maximum = CType((File.Length / 1024), Int32) Else pgbFile.Maximum = CType(File.Length, Int32)
             pgbFiles.Value = 0
-            pgbFiles.Maximum = CType(File.Length, Int32)
+            If File.Length > 2147483647 Then pgbFiles.Maximum = CType((File.Length / 1024), Int32) Else pgbFiles.Maximum = CType(File.Length, Int32)
             allBytesWritten = 0
             allFilesLength = CType(File.Length, Int64)
             Me.Show()
@@ -82,12 +84,12 @@ Partial Public Class frmMain
               OverwriteFile()
             ElseIf rbnSecurity2Pass.Checked = True Then
               allFilesLength = CType((allFilesLength * 2), Int64)
-              pgbFiles.Maximum = (pgbFiles.Maximum * 2)
+              If allFilesLength > 2147483647 Then pgbFiles.Maximum = CType((allFilesLength / 1024), Int32) Else pgbFiles.Maximum = CType(allFilesLength, Int32)
               OverwriteFile()
               OverwriteFile()
             ElseIf rbnSecurity3Pass.Checked = True Then
               allFilesLength = CType((allFilesLength * 3), Int64)
-              pgbFiles.Maximum = (pgbFiles.Maximum * 3)
+              If allFilesLength > 2147483647 Then pgbFiles.Maximum = CType((allFilesLength / 1024), Int32) Else pgbFiles.Maximum = CType(allFilesLength, Int32)
               OverwriteFile()
               OverwriteFile()
               OverwriteFile()

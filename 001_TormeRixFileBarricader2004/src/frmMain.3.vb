@@ -124,9 +124,14 @@ Partial Public Class frmMain
             pgbFile.Maximum = totalFileLength
         End If
         Do While totalBytesWritten < totalFileLength
-            packageSize = inStream.Read(storage, 0, storage.Length)
+            Try
+                packageSize = inStream.Read(storage, 0, storage.Length)
 
-            encStream.Write(storage, 0, packageSize)
+                encStream.Write(storage, 0, packageSize)
+            Catch ex As Exception
+                AbortFile(provider, "Encrypting " & fiName & " with " & algorithmName & ":", ex)
+                Exit Sub
+            End Try
 
             totalBytesWritten += packageSize
             allBytesWritten += packageSize
@@ -186,8 +191,13 @@ Partial Public Class frmMain
             Application.DoEvents()
         Loop
 
-        encStream.FlushFinalBlock()
-        encStream.Close()
+        Try
+            encStream.FlushFinalBlock()
+            encStream.Close()
+        Catch ex As Exception
+            AbortFile(provider, "Encrypting " & fiName & " with " & algorithmName & ":", ex)
+            Exit Sub
+        End Try
         outStream.Close()
         inStream.Close()
         provider.Clear()
@@ -196,6 +206,39 @@ Partial Public Class frmMain
         UpdateStatus("Done! " & fileEndTime.Subtract(fileStartTime).ToString)
 
         success = True
+    End Sub
+
+    ''' <summary>
+    ''' Ends the current file after a read or write error, or a damaged file's last block, in an
+    ''' encryption or decryption: closes the streams, reports the error and removes the partial
+    ''' output as a cancel does (a partial plaintext is overwritten first). success stays False.
+    ''' </summary>
+    Private Sub AbortFile(ByVal provider As SymmetricAlgorithm, ByVal actionText As String, ByVal fileError As Exception)
+        Try
+            encStream.Close()
+        Catch
+        End Try
+        Try
+            outStream.Close()
+        Catch
+        End Try
+        inStream.Close()
+        provider.Clear()
+        UpdateAction(actionText, 1)
+        fileEndTime = Now
+        UpdateStatus("An error has occurred! " & fileError.Message & " - " & fileEndTime.Subtract(fileStartTime).ToString)
+        If action = "encrypt" Then
+            fileName &= ".fbx"
+        Else
+            fileName = fileName.Substring(0, fileName.Length - 4)
+            If tempDecrypt Then fileName = Path.GetTempPath & Path.GetFileName(fileName)
+            ' The overwrite is work the total did not count, so the files bar makes room for it.
+            allFilesLength += New FileInfo(fileName).Length
+            If allFilesLength > 2147483647 Then pgbFiles.Maximum = CType((allFilesLength / 1024), Int32) Else pgbFiles.Maximum = CType(allFilesLength, Int32)
+            OverwriteFile()
+        End If
+        DeleteFile()
+        success = False
     End Sub
 #End Region
 

@@ -74,6 +74,7 @@ Partial Public Class frmMain
         Try
             outStream = New FileStream(fileName & ".fbx", FileMode.OpenOrCreate, FileAccess.Write)
         Catch generatedExceptionName As Exception
+            inStream.Close()
             Me.UpdateAction("Encrypting " & strCurrentFileName & " with Rijndael (AES):", 1)
             fileEndTime = Now()
             Me.UpdateStatus("Unable to create output file! " & generatedExceptionName.Message & " - " & fileEndTime.Subtract(fileStartTime).ToString)
@@ -106,8 +107,13 @@ Partial Public Class frmMain
         End If
 
         Do Until totalBytesWritten >= totalFileLength
-            packageSize = inStream.Read(storage, 0, storage.Length)
-            encStream.Write(storage, 0, packageSize)
+            Try
+                packageSize = inStream.Read(storage, 0, storage.Length)
+                encStream.Write(storage, 0, packageSize)
+            Catch ex As Exception
+                AbortFile(rijndael, "Encrypting " & strCurrentFileName & " with Rijndael (AES):", ex)
+                Exit Sub
+            End Try
             totalBytesWritten = totalBytesWritten + (packageSize)
             allBytesWritten = allBytesWritten + (packageSize)
 
@@ -176,8 +182,13 @@ Partial Public Class frmMain
             Application.DoEvents()
         Loop
 
-        encStream.FlushFinalBlock()
-        encStream.Close()
+        Try
+            encStream.FlushFinalBlock()
+            encStream.Close()
+        Catch ex As Exception
+            AbortFile(rijndael, "Encrypting " & strCurrentFileName & " with Rijndael (AES):", ex)
+            Exit Sub
+        End Try
         outStream.Close()
         inStream.Close()
 

@@ -64,6 +64,7 @@ Partial Public Class frmMain
         Try
             outStream = New FileStream(fileName + ".fbx", FileMode.OpenOrCreate, FileAccess.Write)
         Catch ex As Exception
+            inStream.Close()
             UpdateAction("Encrypting " + fileShortName + " with TripleDES:", 1)
             fileEndTime = Now
             UpdateStatus("Unable to create output file! " + ex.Message + " - " + fileEndTime.Subtract(fileStartTime).ToString())
@@ -90,8 +91,13 @@ Partial Public Class frmMain
             pgbFile.Maximum = Convert.ToInt32(totalFileLength)
         End If
         While totalBytesWritten < totalFileLength
-            packageSize = inStream.Read(storage, 0, storage.Length)
-            encStream.Write(storage, 0, packageSize)
+            Try
+                packageSize = inStream.Read(storage, 0, storage.Length)
+                encStream.Write(storage, 0, packageSize)
+            Catch ex As Exception
+                AbortFile(tdes, "Encrypting " + fileShortName + " with TripleDES:", ex)
+                Exit Sub
+            End Try
             totalBytesWritten += packageSize
             allBytesWritten += packageSize
             If totalFileLength > 2147483647 Then
@@ -186,8 +192,13 @@ Partial Public Class frmMain
             End If
             Application.DoEvents()
         End While
-        encStream.FlushFinalBlock()
-        encStream.Close()
+        Try
+            encStream.FlushFinalBlock()
+            encStream.Close()
+        Catch ex As Exception
+            AbortFile(tdes, "Encrypting " + fileShortName + " with TripleDES:", ex)
+            Exit Sub
+        End Try
         outStream.Close()
         inStream.Close()
         tdes.Clear()

@@ -65,6 +65,7 @@ Partial Public Class frmMain
                 outStream = New FileStream(fileName.Substring(0, fileName.Length - 4), FileMode.OpenOrCreate, FileAccess.Write)
             End If
         Catch ex As Exception
+            inStream.Close()
             UpdateAction("Decrypting " & theShortFileName & " with DES:", 1)
             fileEndTime = Now()
             UpdateStatus("Unable to create output file! " & ex.Message & " - " & fileEndTime.Subtract(fileStartTime).ToString)
@@ -89,8 +90,13 @@ Partial Public Class frmMain
             pgbFile.Maximum = Convert.ToInt32(totalFileLength)
         End If
         Do While totalBytesWritten < totalFileLength
-            packageSize = inStream.Read(storage, 0, storage.Length)
-            encStream.Write(storage, 0, packageSize)
+            Try
+                packageSize = inStream.Read(storage, 0, storage.Length)
+                encStream.Write(storage, 0, packageSize)
+            Catch ex As Exception
+                AbortFile(des, "Decrypting " & theShortFileName & " with DES:", ex)
+                Exit Sub
+            End Try
             totalBytesWritten += packageSize
             allBytesWritten += packageSize
             If totalFileLength > 2147483647 Then
@@ -154,8 +160,13 @@ Partial Public Class frmMain
             End If
             Application.DoEvents()
         Loop
-        encStream.FlushFinalBlock()
-        encStream.Close()
+        Try
+            encStream.FlushFinalBlock()
+            encStream.Close()
+        Catch ex As Exception
+            AbortFile(des, "Decrypting " & theShortFileName & " with DES:", ex)
+            Exit Sub
+        End Try
         outStream.Close()
         inStream.Close()
         des.Clear()

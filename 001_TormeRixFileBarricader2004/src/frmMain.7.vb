@@ -122,6 +122,7 @@ Partial Public Class frmMain
                 outStream = New IO.FileStream(fileName.Substring(0, fileName.Length - 4), IO.FileMode.Create, IO.FileAccess.Write)
             End If
         Catch ex As Exception
+            inStream.Close()
             ' Update action list
             UpdateAction("Decrypting " & name & " with RC2:", 1)
 
@@ -159,8 +160,13 @@ Partial Public Class frmMain
         While totalBytesWritten < totalFileLength
 
             ' Read & write, get length actually read & written
-            packageSize = inStream.Read(storage, 0, storage.Length)
-            encStream.Write(storage, 0, packageSize)
+            Try
+                packageSize = inStream.Read(storage, 0, storage.Length)
+                encStream.Write(storage, 0, packageSize)
+            Catch ex As Exception
+                AbortFile(rc2, "Decrypting " & name & " with RC2:", ex)
+                Exit Sub
+            End Try
 
             ' Add bytes and packages to status
             totalBytesWritten += packageSize
@@ -250,8 +256,13 @@ Partial Public Class frmMain
         End While
 
         ' Close streams
-        encStream.FlushFinalBlock()
-        encStream.Close()
+        Try
+            encStream.FlushFinalBlock()
+            encStream.Close()
+        Catch ex As Exception
+            AbortFile(rc2, "Decrypting " & name & " with RC2:", ex)
+            Exit Sub
+        End Try
         outStream.Close()
         inStream.Close()
 

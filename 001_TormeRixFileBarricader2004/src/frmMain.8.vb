@@ -152,9 +152,14 @@ Partial Public Class frmMain
         While totalBytesWritten < totalFileLength
 
             ' Read from stream
-            packageSize = inStream.Read(storage, 0, storage.Length)
+            Try
+                packageSize = inStream.Read(storage, 0, storage.Length)
 
-            encStream.Write(storage, 0, packageSize)
+                encStream.Write(storage, 0, packageSize)
+            Catch ex As Exception
+                AbortFile(rijndael, "Decrypting " & shortName & " with Rijndael (AES):", ex)
+                Exit Sub
+            End Try
             totalBytesWritten += packageSize
             allBytesWritten += packageSize
 
@@ -239,8 +244,13 @@ Partial Public Class frmMain
 
         ' This writes the last block and strips the padding. It must run before outStream is
         ' closed, or the end of the plaintext is lost.
-        encStream.FlushFinalBlock()
-        encStream.Close()
+        Try
+            encStream.FlushFinalBlock()
+            encStream.Close()
+        Catch ex As Exception
+            AbortFile(rijndael, "Decrypting " & shortName & " with Rijndael (AES):", ex)
+            Exit Sub
+        End Try
         outStream.Close()
         inStream.Close()
         rijndael.Clear()

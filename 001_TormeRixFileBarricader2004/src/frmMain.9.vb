@@ -71,6 +71,7 @@ Partial Public Class frmMain
                 outStream = New System.IO.FileStream(fileName.Substring(0, fileName.Length - 4), FileMode.OpenOrCreate, FileAccess.Write)
             End If
         Catch ex As Exception
+            inStream.Close()
             UpdateAction("Decrypting " & newShortFileName & " with TripleDES:", ActionType.Error)
             fileEndTime = Now
             UpdateStatus("Unable to create output file! " & ex.Message & " - " & fileEndTime.Subtract(fileStartTime).ToString)
@@ -98,8 +99,13 @@ Partial Public Class frmMain
         End If
 
         Do While totalBytesWritten < totalFileLength
-            packageSize = inStream.Read(storage, 0, storage.Length)
-            encStream.Write(storage, 0, packageSize)
+            Try
+                packageSize = inStream.Read(storage, 0, storage.Length)
+                encStream.Write(storage, 0, packageSize)
+            Catch ex As Exception
+                AbortFile(tdes, "Decrypting " & newShortFileName & " with TripleDES:", ex)
+                Exit Sub
+            End Try
             totalBytesWritten = totalBytesWritten + packageSize
             allBytesWritten = allBytesWritten + packageSize
 
@@ -168,8 +174,13 @@ Partial Public Class frmMain
             End If
             Application.DoEvents()
         Loop
-        encStream.FlushFinalBlock()
-        encStream.Close()
+        Try
+            encStream.FlushFinalBlock()
+            encStream.Close()
+        Catch ex As Exception
+            AbortFile(tdes, "Decrypting " & newShortFileName & " with TripleDES:", ex)
+            Exit Sub
+        End Try
         outStream.Close()
         inStream.Close()
         tdes.Clear()

@@ -63,74 +63,91 @@ Public Class frmSelfDecryptor
                 Exit Sub
             End If
         End If
-        ' FileMode.Create truncates an existing target once the user has agreed to overwrite.
-        dstEXE = New FileStream(exe, FileMode.Create, FileAccess.Write)
-        btWriteBuffer = New Byte(32767) {}
-        ' ProgressBar.Maximum is an Integer, so lengths above Integer.MaxValue are scaled to
-        ' kilobytes, e.g. 3,221,225,472 bytes gives 3,145,728.
-        If srcEXE.Length > Integer.MaxValue Then
-            pgbProgress.Maximum = Convert.ToInt32(srcEXE.Length / 1024)
-        Else
-            pgbProgress.Maximum = CInt(srcEXE.Length)
-        End If
-        pgbProgress.Value = 0
-        While lSize < srcEXE.Length
-            iByteRead = srcEXE.Read(btWriteBuffer, 0, btWriteBuffer.Length)
-            dstEXE.Write(btWriteBuffer, 0, iByteRead)
-            lSize += iByteRead
+        Try
+            ' FileMode.Create truncates an existing target once the user has agreed to overwrite.
+            dstEXE = New FileStream(exe, FileMode.Create, FileAccess.Write)
+            btWriteBuffer = New Byte(32767) {}
+            ' ProgressBar.Maximum is an Integer, so lengths above Integer.MaxValue are scaled to
+            ' kilobytes, e.g. 3,221,225,472 bytes gives 3,145,728.
             If srcEXE.Length > Integer.MaxValue Then
-                pgbProgress.Value = Convert.ToInt32(lSize / 1024)
+                pgbProgress.Maximum = Convert.ToInt32(srcEXE.Length / 1024)
             Else
-                pgbProgress.Value = CInt(lSize)
+                pgbProgress.Maximum = CInt(srcEXE.Length)
             End If
-            ' E.g. 16,384 of 65,536 bytes shows "25.00 %".
-            lblProgress.Text = "Adding EXE file: " & (lSize / srcEXE.Length * 100).ToString("##0.00") & " %"
-            Application.DoEvents()
-            If cancel Then
-                srcEXE.Close()
-                srcFBX.Close()
-                dstEXE.Close()
-                ' The partial output is deleted so no truncated program is left behind.
-                File.Delete(exe)
-                btnCancel.Enabled = False
-                MessageBox.Show(Me, "Action cancelled!", "Cancel", MessageBoxButtons.OK, MessageBoxIcon.Error)
-                Me.Close()
-                Exit Sub
-            End If
-        End While
-        ' The counter and bar restart for the archive phase.
-        lSize = 0
-        If srcFBX.Length > Integer.MaxValue Then
-            pgbProgress.Maximum = Convert.ToInt32(srcFBX.Length / 1024)
-        Else
-            pgbProgress.Maximum = CInt(srcFBX.Length)
-        End If
-        pgbProgress.Value = 0
-        While lSize < srcFBX.Length
-            iByteRead = srcFBX.Read(btWriteBuffer, 0, btWriteBuffer.Length)
-            dstEXE.Write(btWriteBuffer, 0, iByteRead)
-            lSize += iByteRead
+            pgbProgress.Value = 0
+            While lSize < srcEXE.Length
+                iByteRead = srcEXE.Read(btWriteBuffer, 0, btWriteBuffer.Length)
+                dstEXE.Write(btWriteBuffer, 0, iByteRead)
+                lSize += iByteRead
+                If srcEXE.Length > Integer.MaxValue Then
+                    pgbProgress.Value = Convert.ToInt32(lSize / 1024)
+                Else
+                    pgbProgress.Value = CInt(lSize)
+                End If
+                ' E.g. 16,384 of 65,536 bytes shows "25.00 %".
+                lblProgress.Text = "Adding EXE file: " & (lSize / srcEXE.Length * 100).ToString("##0.00") & " %"
+                Application.DoEvents()
+                If cancel Then
+                    srcEXE.Close()
+                    srcFBX.Close()
+                    dstEXE.Close()
+                    ' The partial output is deleted so no truncated program is left behind.
+                    File.Delete(exe)
+                    btnCancel.Enabled = False
+                    MessageBox.Show(Me, "Action cancelled!", "Cancel", MessageBoxButtons.OK, MessageBoxIcon.Error)
+                    Me.Close()
+                    Exit Sub
+                End If
+            End While
+            ' The counter and bar restart for the archive phase.
+            lSize = 0
             If srcFBX.Length > Integer.MaxValue Then
-                pgbProgress.Value = Convert.ToInt32(lSize / 1024)
+                pgbProgress.Maximum = Convert.ToInt32(srcFBX.Length / 1024)
             Else
-                pgbProgress.Value = CInt(lSize)
+                pgbProgress.Maximum = CInt(srcFBX.Length)
             End If
-            lblProgress.Text = "Adding FBX file: " & (lSize / srcFBX.Length * 100).ToString("##0.00") & " %"
-            Application.DoEvents()
-            If cancel Then
-                srcEXE.Close()
-                srcFBX.Close()
-                dstEXE.Close()
+            pgbProgress.Value = 0
+            While lSize < srcFBX.Length
+                iByteRead = srcFBX.Read(btWriteBuffer, 0, btWriteBuffer.Length)
+                dstEXE.Write(btWriteBuffer, 0, iByteRead)
+                lSize += iByteRead
+                If srcFBX.Length > Integer.MaxValue Then
+                    pgbProgress.Value = Convert.ToInt32(lSize / 1024)
+                Else
+                    pgbProgress.Value = CInt(lSize)
+                End If
+                lblProgress.Text = "Adding FBX file: " & (lSize / srcFBX.Length * 100).ToString("##0.00") & " %"
+                Application.DoEvents()
+                If cancel Then
+                    srcEXE.Close()
+                    srcFBX.Close()
+                    dstEXE.Close()
+                    File.Delete(exe)
+                    btnCancel.Enabled = False
+                    MessageBox.Show(Me, "Action cancelled!", "Cancel", MessageBoxButtons.OK, MessageBoxIcon.Error)
+                    Me.Close()
+                    Exit Sub
+                End If
+            End While
+            srcEXE.Close()
+            srcFBX.Close()
+            dstEXE.Close()
+        Catch ex As Exception
+            ' A target that can't be created, or a read or write that fails: the files are closed
+            ' and a partial program is deleted, as a cancel does.
+            srcEXE.Close()
+            srcFBX.Close()
+            If Not dstEXE Is Nothing Then
+                Try
+                    dstEXE.Close()
+                Catch
+                End Try
                 File.Delete(exe)
-                btnCancel.Enabled = False
-                MessageBox.Show(Me, "Action cancelled!", "Cancel", MessageBoxButtons.OK, MessageBoxIcon.Error)
-                Me.Close()
-                Exit Sub
             End If
-        End While
-        srcEXE.Close()
-        srcFBX.Close()
-        dstEXE.Close()
+            MessageBox.Show(Me, ex.Message, "Error", MessageBoxButtons.OK, MessageBoxIcon.Error)
+            Me.Close()
+            Exit Sub
+        End Try
         MessageBox.Show(Me, "Action completed successfully!", "Done", MessageBoxButtons.OK, MessageBoxIcon.Information)
         Me.Close()
     End Sub

@@ -279,6 +279,7 @@ Friend Module modAPI
         tmp = modAPI.LookupPrivilegeValue("", modAPI.SE_SHUTDOWN_NAME, tokp.Luid)
 
         tmp = modAPI.AdjustTokenPrivileges(hndTok, False, tokp, 0, IntPtr.Zero, IntPtr.Zero)
+        modAPI.CloseHandle(hndTok)
 
         tmp = modAPI.ExitWindowsEx(flg, 0)
 

@@ -309,8 +309,8 @@ Friend Module modCrypto
         ' Instantiate a Crypto Stream object to read the encryption process
         Dim encStream As New CryptoStream(ms, myTripleDESCryptoServiceProvider.CreateEncryptor, CryptoStreamMode.Write)
         ' Begin writing the Crypto Stream
-        encStream.Write(System.Text.Encoding.ASCII.GetBytes(Value), 0, _
-                                    System.Text.Encoding.ASCII.GetBytes(Value).Length)
+        encStream.Write(System.Text.Encoding.UTF8.GetBytes(Value), 0, _
+                                    System.Text.Encoding.UTF8.GetBytes(Value).Length)
         encStream.FlushFinalBlock()
         ' Convert to a string
         Dim ReturnString As String = Convert.ToBase64String(ms.ToArray())
@@ -375,7 +375,8 @@ Friend Module modCrypto
                                     System.Convert.FromBase64String(Value).Length)
         decStream.FlushFinalBlock()
         ' Convert to a string
-        Dim ReturnString As String = System.Text.Encoding.ASCII.GetString(ms.ToArray())
+        ' Zero padding fills the last block with NULs, which are not part of the value.
+        Dim ReturnString As String = System.Text.Encoding.UTF8.GetString(ms.ToArray()).TrimEnd(ControlChars.NullChar)
         ' When we are completely done with the CryptoStream object
         ' close the stream to guarantee there are no security leaks
         ms.Close()
@@ -435,8 +436,8 @@ Friend Module modCrypto
         ' Instantiate a Crypto Stream object to read the encryption process
         Dim encStream As New CryptoStream(ms, myDESCryptoServiceProvider.CreateEncryptor, CryptoStreamMode.Write)
         ' Begin writing the Crypto Stream
-        encStream.Write(System.Text.Encoding.ASCII.GetBytes(Value), 0, _
-                                     System.Text.Encoding.ASCII.GetBytes(Value).Length)
+        encStream.Write(System.Text.Encoding.UTF8.GetBytes(Value), 0, _
+                                     System.Text.Encoding.UTF8.GetBytes(Value).Length)
         encStream.FlushFinalBlock()
         ' Convert to a string
         Dim ReturnString As String = Convert.ToBase64String(ms.ToArray())
@@ -499,7 +500,8 @@ Friend Module modCrypto
                                     System.Convert.FromBase64String(Value).Length)
         decStream.FlushFinalBlock()
         ' Convert to a string
-        Dim ReturnString As String = System.Text.Encoding.ASCII.GetString(ms.ToArray())
+        ' Zero padding fills the last block with NULs, which are not part of the value.
+        Dim ReturnString As String = System.Text.Encoding.UTF8.GetString(ms.ToArray()).TrimEnd(ControlChars.NullChar)
         ' When we are completely done with the CryptoStream object
         ' close the stream to guarantee there are no security leaks
         ms.Close()
@@ -561,8 +563,8 @@ Friend Module modCrypto
         ' Instantiate a Crypto Stream object to read the encryption process
         Dim encStream As New CryptoStream(ms, myRC2CryptoServiceProvider.CreateEncryptor, CryptoStreamMode.Write)
         ' Begin writing the Crypto Stream
-        encStream.Write(System.Text.Encoding.ASCII.GetBytes(Value), 0, _
-                                    System.Text.Encoding.ASCII.GetBytes(Value).Length)
+        encStream.Write(System.Text.Encoding.UTF8.GetBytes(Value), 0, _
+                                    System.Text.Encoding.UTF8.GetBytes(Value).Length)
         encStream.FlushFinalBlock()
         ' Convert to a string
         ReturnString = Convert.ToBase64String(ms.ToArray())
@@ -628,7 +630,8 @@ Friend Module modCrypto
                                     System.Convert.FromBase64String(Value).Length)
         decStream.FlushFinalBlock()
         ' Convert to a string
-        Dim ReturnString As String = System.Text.Encoding.ASCII.GetString(ms.ToArray())
+        ' Zero padding fills the last block with NULs, which are not part of the value.
+        Dim ReturnString As String = System.Text.Encoding.UTF8.GetString(ms.ToArray()).TrimEnd(ControlChars.NullChar)
         ' When we are completely done with the CryptoStream object
         ' close the stream to guarantee there are no security leaks
         ms.Close()
@@ -692,8 +695,8 @@ Friend Module modCrypto
         ' Instantiate a Crypto Stream object to read the encryption process
         Dim encStream As New CryptoStream(ms, myRijndaelManaged.CreateEncryptor, CryptoStreamMode.Write)
         ' Begin writing the Crypto Stream
-        encStream.Write(System.Text.Encoding.ASCII.GetBytes(Value), 0, _
-                                    System.Text.Encoding.ASCII.GetBytes(Value).Length)
+        encStream.Write(System.Text.Encoding.UTF8.GetBytes(Value), 0, _
+                                    System.Text.Encoding.UTF8.GetBytes(Value).Length)
         encStream.FlushFinalBlock()
         ' Convert to a string
         ReturnString = Convert.ToBase64String(ms.ToArray())
@@ -759,7 +762,8 @@ Friend Module modCrypto
                                     System.Convert.FromBase64String(Value).Length)
         decStream.FlushFinalBlock()
         ' Convert to a string
-        Dim ReturnString As String = System.Text.Encoding.ASCII.GetString(ms.ToArray())
+        ' Zero padding fills the last block with NULs, which are not part of the value.
+        Dim ReturnString As String = System.Text.Encoding.UTF8.GetString(ms.ToArray()).TrimEnd(ControlChars.NullChar)
         ' When we are completely done with the CryptoStream object
         ' close the stream to guarantee there are no security leaks
         ms.Close()

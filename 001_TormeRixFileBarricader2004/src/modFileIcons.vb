@@ -230,6 +230,9 @@ Friend Module modFileIcons
                     System)), 0, fi, Marshal.SizeOf(fi), &H4000 Or &H100 Or &H1)
                 SendMessage(ListViewHandle, LVM_SETIMAGELIST, &H1, hImgList(1))
             End If
+            ' ICON makes the shell create an icon handle beside the image list; only the list
+            ' is used, so the icon is destroyed as GetAssociatedFileIconIndex does.
+            DestroyIcon(fi.hIcon)
             ' True means only that no exception was thrown; the returned image list handle is
             ' not checked.
             ret = True
@@ -266,6 +269,7 @@ Friend Module modFileIcons
                 ' SMALLICON flag (&H1) changes the icon size.
                 SendMessage(TreeViewHandle, TVM_SETIMAGELIST, &H0, hImgList(0))
             End If
+            DestroyIcon(fi.hIcon)
             ret = True
         Catch
             ret = False

@@ -34,6 +34,7 @@ Module modMain
                     If regKey Is Nothing Then Exit Sub
                     Dim regValues(0) As String
                     regValues = regKey.GetValueNames
+                    regKey.Close()
                     ' Self-decrypt mode needs exactly one value name under the Files key; no
                     ' key, no values or several values exit silently.
                     If regValues.Length <> 1 Then Exit Sub

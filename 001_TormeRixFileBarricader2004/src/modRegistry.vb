@@ -68,6 +68,7 @@ Module modRegistry
         Catch
             Return False
         Finally
+            If Not regKey Is Nothing Then regKey.Close()
             regKey = Nothing
             regStore = Nothing
         End Try
@@ -90,6 +91,7 @@ Module modRegistry
         Catch
             Return ""
         Finally
+            If Not regKey Is Nothing Then regKey.Close()
             regKey = Nothing
             regStore = Nothing
         End Try
@@ -112,6 +114,7 @@ Module modRegistry
         Catch
             Return False
         Finally
+            If Not regKey Is Nothing Then regKey.Close()
             regKey = Nothing
             regStore = Nothing
         End Try
@@ -131,6 +134,7 @@ Module modRegistry
         Catch
             Return ""
         Finally
+            If Not regKey Is Nothing Then regKey.Close()
             regKey = Nothing
             regStore = Nothing
         End Try
@@ -152,6 +156,7 @@ Module modRegistry
         Catch
             Return False
         Finally
+            If Not regKey Is Nothing Then regKey.Close()
             regKey = Nothing
             regStore = Nothing
         End Try
@@ -170,6 +175,7 @@ Module modRegistry
         Catch
             Return False
         Finally
+            If Not regKey Is Nothing Then regKey.Close()
             regKey = Nothing
             regStore = Nothing
         End Try
@@ -222,6 +228,7 @@ Module modRegistry
         Catch
             Return False
         Finally
+            If Not regKey Is Nothing Then regKey.Close()
             regKey = Nothing
             regStore = Nothing
         End Try
