@@ -192,6 +192,7 @@ Friend Module modAPI
 
         'Enables or disables privileges in a specified access token
         rtn = AdjustTokenPrivileges(htok, False, tkp, 0, IntPtr.Zero, IntPtr.Zero)
+        CloseHandle(htok)
 
         'Shut down, restart or log off
         rtn = ExitWindowsEx(flg, 0)
