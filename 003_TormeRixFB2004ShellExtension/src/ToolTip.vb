@@ -16,10 +16,14 @@ Imports TormeRix.FB2004ShellExtension.TormeRix
 
         ' A shorter file fills fewer bytes and the rest stays zero, so the codes match no case and
         ' add no line.
-        fs.Read(fileString, 0, 116)
-        fbLine = System.Text.Encoding.ASCII.GetString(fileString)
-        Dim fsLen As Long = fs.Length
-        fs.Close()
+        Dim fsLen As Long
+        Try
+            fs.Read(fileString, 0, 116)
+            fbLine = System.Text.Encoding.ASCII.GetString(fileString)
+            fsLen = fs.Length
+        Finally
+            fs.Close()
+        End Try
 
         Dim ttips As String = "Protected by FileBarricader 2004" & vbCrLf
 

@@ -32,10 +32,10 @@ Public Class PropertySheetBase
         Me.Size = New Size(350, 450)
         osv = Environment.OSVersion()
 
-        ' Themed painting is enabled only for version 5 with a minor above 0. Any other major
-        ' version keeps the plain background.
-        If osv.Platform = PlatformID.Win32NT AndAlso _
-            osv.Version.Major = 5 AndAlso osv.Version.Minor > 0 Then m_IsXP = True
+        ' Themed painting is enabled on XP (5.1) or higher; earlier versions keep the plain
+        ' background.
+        If osv.Platform = PlatformID.Win32NT AndAlso (osv.Version.Major > 5 OrElse _
+            osv.Version.Major = 5 AndAlso osv.Version.Minor > 0) Then m_IsXP = True
         osv = Nothing
     End Sub
 #End Region
@@ -161,6 +161,8 @@ Public Class PropertySheetBase
                 ' This must run before m_PropSheet is reset, because the reset drops the only copy
                 ' of the template pointer.
                 Marshal.FreeCoTaskMem(m_PropSheet.pResource)
+                ' The icon handle that AddPages made with GetHicon is freed here too.
+                If Not m_PropSheet.hIcon.Equals(IntPtr.Zero) Then Common.DestroyIcon(m_PropSheet.hIcon)
                 m_PropSheet = New ComDefs.PROPSHEETPAGE
                 If Not m_Icon Is Nothing Then
                     m_Icon.Dispose()
@@ -193,13 +195,15 @@ Public Class PropertySheetBase
                 Return 1
             Case ComDefs.WM_NOTIFY
                 ' hdr.code picks the notification, and the handler's NotifyResult becomes the
-                ' return value.
+                ' return value. The sheet reads PSN_APPLY's result from DWL_MSGRESULT (0), so it is
+                ' set there and the procedure returns 1.
                 hdr = Marshal.PtrToStructure(lParam, GetType(ComDefs.PSHNOTIFY))
                 Select Case hdr.code
                     Case ComDefs.PSNOTIFYCODES.PSN_FIRST ' SETACTIVE
                         Return OnActivate()
                     Case ComDefs.PSNOTIFYCODES.PSN_APPLY ' APPLY
-                        Return OnApply()
+                        Common.SetWindowLong(hWnd, 0, OnApply())
+                        Return 1
                     Case ComDefs.PSNOTIFYCODES.PSN_RESET ' RESET (CANCEL)
                         Return OnCancel()
                     Case ComDefs.PSNOTIFYCODES.PSN_HELP ' The Help button was choosen from Explorer
@@ -231,7 +235,8 @@ Public Class PropertySheetBase
         ' dwSize comes from the marshalled size so the API can tell which PROPSHEETPAGE layout it
         ' was given.
         m_PropSheet.dwSize = Marshal.SizeOf(m_PropSheet)
-        m_PropSheet.dwFlags = ComDefs.PSP_FLAGS.PSP_DEFAULT Or ComDefs.PSP_FLAGS.PSP_USETITLE Or ComDefs.PSP_FLAGS.PSP_USECALLBACK
+        ' PSP_DLGINDIRECT: pResource points to the in-memory template below, not a resource name.
+        m_PropSheet.dwFlags = ComDefs.PSP_FLAGS.PSP_DEFAULT Or ComDefs.PSP_FLAGS.PSP_DLGINDIRECT Or ComDefs.PSP_FLAGS.PSP_USETITLE Or ComDefs.PSP_FLAGS.PSP_USECALLBACK
 
         If Me.RightToLeft = RightToLeft.Yes Then m_PropSheet.dwFlags = m_PropSheet.dwFlags Or ComDefs.PSP_FLAGS.PSP_RTLREADING
         If Not m_Icon Is Nothing Then

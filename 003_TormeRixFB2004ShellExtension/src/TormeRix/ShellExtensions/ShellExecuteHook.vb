@@ -77,7 +77,9 @@ Public MustInherit Class ShellExecuteHookBase
         shInfo.Verb = Marshal.PtrToStringAnsi(pei.lpVerb)
 
         If OnExecute(shInfo) Then
-            pei.hProcess = New IntPtr(33)
+            ' No process was started: hInstApp above 32 reports success, and hProcess stays null.
+            pei.hInstApp = New IntPtr(33)
+            pei.hProcess = IntPtr.Zero
             Return 0
         Else
             Return 1
@@ -102,7 +104,9 @@ Public MustInherit Class ShellExecuteHookBase
         shInfo.Verb = Marshal.PtrToStringUni(pei.lpVerb)
 
         If OnExecute(shInfo) Then
-            pei.hProcess = New IntPtr(33)
+            ' No process was started: hInstApp above 32 reports success, and hProcess stays null.
+            pei.hInstApp = New IntPtr(33)
+            pei.hProcess = IntPtr.Zero
             Return 0
         Else
             Return 1
@@ -135,15 +139,19 @@ Public MustInherit Class ShellExecuteHookBase
         Dim CLSID As String = Common.GetClassID(t)
         Dim reg As Microsoft.Win32.RegistryKey
 
-        ' OpenSubKey returns Nothing when the key is missing, and DeleteValue throws when the
-        ' value is absent, so unregistering a type that was never registered raises an error.
+        ' OpenSubKey returns Nothing when the key is missing, and a value that is absent is
+        ' skipped, so unregistering twice or after a failed registration still clears both keys.
         reg = Registry.LocalMachine.OpenSubKey("Software\Microsoft\Windows\CurrentVersion\Shell Extensions\Approved", True)
-        reg.DeleteValue(CLSID)
-        reg.Close()
+        If Not reg Is Nothing Then
+            reg.DeleteValue(CLSID, False)
+            reg.Close()
+        End If
         reg = Nothing
         reg = Registry.LocalMachine.OpenSubKey("Software\Microsoft\Windows\CurrentVersion\Explorer\ShellExecuteHooks", True)
-        reg.DeleteValue(CLSID)
-        reg.Close()
+        If Not reg Is Nothing Then
+            reg.DeleteValue(CLSID, False)
+            reg.Close()
+        End If
         reg = Nothing
     End Sub
 

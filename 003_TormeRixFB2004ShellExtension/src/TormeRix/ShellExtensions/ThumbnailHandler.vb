@@ -146,10 +146,11 @@ Public MustInherit Class ThumbnailHandlerBase
             ' there.
             pdwFlags = m_Flags
             pdwPriority = GetPriority
-            ' cch counts characters. A 300-character location with a 260-character buffer copies
-            ' 260.
-            If nStr.Length < cch Then cch = nStr.Length
-            Marshal.Copy(nStr, 0, New IntPtr(pszPathBuffer), cch)
+            ' cch counts characters, the terminating null included. A 300-character location with a
+            ' 260-character buffer copies 259 and the null.
+            If nStr.Length < cch Then cch = nStr.Length + 1
+            Marshal.Copy(nStr, 0, New IntPtr(pszPathBuffer), cch - 1)
+            Marshal.WriteInt16(New IntPtr(pszPathBuffer), (cch - 1) * 2, 0)
         Catch
         End Try
     End Sub
