@@ -142,11 +142,14 @@ Public MustInherit Class IconHandlerBase
             s = s & Chr(0)
             ' cchMax counts bytes here, and the length includes the appended null. For
             ' example, "C:\a.ico" plus the null is 9, so 9 bytes are copied into a 260-byte
-            ' buffer.
-            If s.Length < cchMax Then cchMax = s.Length
+            ' buffer. The ANSI interface takes the system code page, and a path cut at the
+            ' buffer's size still ends in a null.
+            Dim bytes() As Byte = Encoding.Default.GetBytes(s)
+            If bytes.Length < cchMax Then cchMax = bytes.Length
 
             ' fill the buffer 
-            Marshal.Copy(Encoding.ASCII.GetBytes(s), 0, szIconFile, cchMax)
+            Marshal.Copy(bytes, 0, szIconFile, cchMax)
+            Marshal.WriteByte(szIconFile, cchMax - 1, 0)
         Catch ex As Exception
             ' return specific values that indicate failure 
             Return IconHandlerReturnFlags.DontCache Or _
@@ -205,11 +208,12 @@ Public MustInherit Class IconHandlerBase
             ' Append a null character.
             s = s & Chr(0)
             ' cchMax counts characters here. Each char is written as 2 bytes, so "C:\a.ico"
-            ' plus the null fills 18 bytes.
+            ' plus the null fills 18 bytes. A path cut at the buffer's size still ends in a null.
             If s.Length < cchMax Then cchMax = s.Length
 
             ' fill the buffer 
             Marshal.Copy(s.ToCharArray(), 0, szIconFile, cchMax)
+            Marshal.WriteInt16(szIconFile, (cchMax - 1) * 2, 0)
         Catch ex As Exception
             ' return specific values that indicate failure 
             Return IconHandlerReturnFlags.DontCache Or _

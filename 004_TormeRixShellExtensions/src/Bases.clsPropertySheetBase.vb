@@ -58,11 +58,10 @@ Public Class PropertySheetBase
         With Environment.OSVersion
             ' if XP-based system
             If .Platform = PlatformID.Win32NT Then
-                ' Only version 5 with a minor version above 0 sets the flag. A major version
-                ' of 6 or more leaves it False, so OnPaintBackground skips theme drawing
-                ' there.
-                If .Version.Major = 5 Then
-                    If .Version.Minor > 0 Then
+                ' Version 5 with a minor version above 0, or any later major version, sets the
+                ' flag, so OnPaintBackground draws the themed background there.
+                If .Version.Major >= 5 Then
+                    If .Version.Major > 5 OrElse .Version.Minor > 0 Then
                         m_IsXP = True   ' XP or higher
                     End If
                 End If
@@ -248,6 +247,8 @@ Public Class PropertySheetBase
             Case PSPCALLBACKMESSAGES.PSPCB_RELEASE
                 ' deallocate memory 
                 Marshal.FreeCoTaskMem(m_PropSheet.pResource)
+                ' The icon handle that AddPages made with GetHicon is freed here too.
+                If Not m_PropSheet.hIcon.Equals(IntPtr.Zero) Then Common.DestroyIcon(m_PropSheet.hIcon)
                 ' Cleared only after the free, because pResource is read from this structure.
                 ' Clearing it also drops the two delegates that the sheet held.
                 m_PropSheet = Nothing
@@ -282,7 +283,8 @@ Public Class PropertySheetBase
                 Return 1
 
             ' The NotifyResult of the handler is the procedure's result. Unhandled codes and
-            ' PSN_HELP return 0.
+            ' PSN_HELP return 0. The sheet reads PSN_APPLY's result from DWL_MSGRESULT (0), so
+            ' it is set there and the procedure returns 1.
             Case 78 ' WM_NOTIFY
                 ' Parse the lParam into a PSHNOTIFY structure.
                 ' Only the NMHDR is important to us, since it contains the 
@@ -297,7 +299,8 @@ Public Class PropertySheetBase
 
                     Case PSNOTIFYCODES.PSN_APPLY
                         ' received if IDOK or IDAPPLY pressed
-                        Return OnApply()
+                        Common.SetWindowLong(hWnd, 0, OnApply())
+                        Return 1
 
                     Case PSNOTIFYCODES.PSN_RESET
                         ' received if IDCANCEL pressed
@@ -333,7 +336,9 @@ Public Class PropertySheetBase
         With m_PropSheet
             ' The property sheet uses dwSize to tell which structure layout it received.
             .dwSize = Marshal.SizeOf(m_PropSheet)
-            .dwFlags = PSP_FLAGS.PSP_USEREFPARENT + _
+            ' PSP_DLGINDIRECT: pResource points to the in-memory template below.
+            .dwFlags = PSP_FLAGS.PSP_DLGINDIRECT + _
+                       PSP_FLAGS.PSP_USEREFPARENT + _
                        PSP_FLAGS.PSP_USETITLE + _
                        PSP_FLAGS.PSP_USECALLBACK
 

@@ -66,19 +66,9 @@ Public MustInherit Class ShellExecuteHookBase
         sei.Verb = Marshal.PtrToStringAnsi(pei.lpVerb)
         ' check for result and prevent windows to start a process
         If OnExecute(sei) Then
-            ' The value of the hProcess member is namely the handle of
-            ' the newly created process. For example, an assignment as 
-            ' follows could be useful: pei.hProcess = CType(33, IntPtr)
-            ' Unfortunately, notifying ShellExecute that the icon has changed 
-            ' does not seem to work at all. Therefore, invocation of the function
-            ' SHChangeNotify with actions as described in the Platform SDK
-            ' does not make sense at all. Nonetheless, the action specified by 
-            ' the value SHCNF_FLUSH will cause ShellExecute to return success 
-            ' although no process was created at all. Success cannot be 
-            ' indicated by assignment of an invalid value to the hProcess
-            ' member of the structure like zero or minus one. Therefore, 
-            ' return immediately with success.
-            pei.hProcess = New IntPtr(33)
+            ' No process was started: hInstApp above 32 reports success, and hProcess stays null.
+            pei.hInstApp = New IntPtr(33)
+            pei.hProcess = IntPtr.Zero
 
             ' 0 (S_OK) tells ShellExecute that the hook handled the call. 1 (S_FALSE) lets
             ' default processing continue.
@@ -114,19 +104,9 @@ Public MustInherit Class ShellExecuteHookBase
         sei.Verb = Marshal.PtrToStringUni(pei.lpVerb)
         ' check for result and prevent windows to start a process
         If OnExecute(sei) Then
-            ' The value of the hProcess member is namely the handle of
-            ' the newly created process. For example, an assignment as 
-            ' follows could be useful: pei.hProcess = CType(33, IntPtr)
-            ' Unfortunately, notifying ShellExecute that the icon has changed 
-            ' does not seem to work at all. Therefore, invocation of the function
-            ' SHChangeNotify with actions as described in the Platform SDK
-            ' does not make sense at all. Nonetheless, the action specified by 
-            ' the value SHCNF_FLUSH will cause ShellExecute to return success 
-            ' although no process was created at all. Success cannot be 
-            ' indicated by assignment of an invalid value to the hProcess
-            ' member of the structure like zero or minus one. Therefore, 
-            ' return immediately with success.
-            pei.hProcess = New IntPtr(33)
+            ' No process was started: hInstApp above 32 reports success, and hProcess stays null.
+            pei.hInstApp = New IntPtr(33)
+            pei.hProcess = IntPtr.Zero
 
             Return 0
 
@@ -177,9 +157,8 @@ Public MustInherit Class ShellExecuteHookBase
     <EditorBrowsable(EditorBrowsableState.Never), _
      ComUnregisterFunction()> _
      Private Shared Sub ComUnreg(ByVal t As Type)
-        ' OpenSubKey returns Nothing when a key is missing, and DeleteValue throws when the
-        ' value is absent. Unregistering a class that was never registered therefore raises an
-        ' exception.
+        ' OpenSubKey returns Nothing when a key is missing, and an absent value is skipped, so
+        ' unregistering twice or after a failed registration still clears both keys.
         Dim strClsid As String = Common.GetClassID(t)
         Dim regKey As RegistryKey
         Dim regKey1 As RegistryKey
@@ -191,8 +170,10 @@ Public MustInherit Class ShellExecuteHookBase
                       "\Shell Extensions" + _
                       "\Approved", True)
 
-        regKey.DeleteValue(strClsid)
-        regKey.Close()
+        If Not (regKey Is Nothing) Then
+            regKey.DeleteValue(strClsid, False)
+            regKey.Close()
+        End If
         regKey = Nothing
         ' remove it as a hook
         regKey1 = _
@@ -201,8 +182,10 @@ Public MustInherit Class ShellExecuteHookBase
                       "\Windows\CurrentVersion" + _
                       "\Explorer\ShellExecuteHooks", True)
 
-        regKey1.DeleteValue(strClsid)
-        regKey1.Close()
+        If Not (regKey1 Is Nothing) Then
+            regKey1.DeleteValue(strClsid, False)
+            regKey1.Close()
+        End If
         regKey1 = Nothing
     End Sub ' ComUnreg
 End Class ' ShellExecuteHookBase
