@@ -105,6 +105,24 @@ Partial Public Class frmMain
     Friend WithEvents rbn192Bit As System.Windows.Forms.RadioButton
     Friend WithEvents rbn128Bit As System.Windows.Forms.RadioButton
     Friend WithEvents rbn64Bit As System.Windows.Forms.RadioButton
+    Friend WithEvents txtPassword As System.Windows.Forms.TextBox
+    Friend WithEvents grpFileInformation As System.Windows.Forms.GroupBox
+    Friend WithEvents grpSecurity As System.Windows.Forms.GroupBox
+    Friend WithEvents btnSecurityCancel As System.Windows.Forms.Button
+    Friend WithEvents btnSecurityNext As System.Windows.Forms.Button
+    Friend WithEvents rbnDES As System.Windows.Forms.RadioButton
+    Friend WithEvents rbnRC2 As System.Windows.Forms.RadioButton
+    Friend WithEvents rbnRijndael As System.Windows.Forms.RadioButton
+    Friend WithEvents rbnTripleDES As System.Windows.Forms.RadioButton
+    Friend WithEvents chkSecurityResetFileAttributes As System.Windows.Forms.CheckBox
+    Friend WithEvents rbnSecurity3Pass As System.Windows.Forms.RadioButton
+    Friend WithEvents rbnSecurity2Pass As System.Windows.Forms.RadioButton
+    Friend WithEvents rbnSecurity1Pass As System.Windows.Forms.RadioButton
+    Friend WithEvents chkSecurityOverwrite As System.Windows.Forms.CheckBox
+    Friend WithEvents grpFiles As System.Windows.Forms.GroupBox
+    Friend WithEvents btnFilesNext As System.Windows.Forms.Button
+    Friend WithEvents tvwFiles As System.Windows.Forms.TreeView
+    Friend WithEvents btnFilesCancel As System.Windows.Forms.Button
 #End Region
 
 

@@ -26,7 +26,7 @@ Public Class frmSelfDecryptor
 
 #End Region
 
-#Region " Public Part - Form Icon "
+#Region " Load "
     Private Sub frmSelfDecryptor_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
         ' BeginInvoke runs CreateSelfDecryptor once the dialog shows, on the form's own thread, so
         ' Load returns first; the copy loops keep the dialog painted and Cancel heard.
@@ -34,7 +34,7 @@ Public Class frmSelfDecryptor
     End Sub
 #End Region
 
-#Region " Private Part - Buttons "
+#Region " Create and Cancel "
     Private Sub CreateSelfDecryptor()
         Dim srcFBX As FileStream
         Dim srcEXE As FileStream

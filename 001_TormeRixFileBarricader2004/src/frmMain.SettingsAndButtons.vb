@@ -7,13 +7,8 @@ Imports System.Windows.Forms
 Imports System.Drawing.Drawing2D
 
 Partial Public Class frmMain
-    Inherits System.Windows.Forms.Form
 
-#Region " Vars & Delegates "
-
-#End Region
-
-#Region " Public Part - Form Item Settings, Icon drawing, Menus "
+#Region " Settings, Icon, Help and About "
     ''' <summary>
     ''' Walks the control tree depth-first and restores each control from its own registry key under
     ''' AppRegKey\Settings, named after the control. A missing or unreadable value throws inside
@@ -129,7 +124,7 @@ Partial Public Class frmMain
 
 #End Region
 
-#Region " Private Part - Buttons "
+#Region " Buttons "
     Private Sub chkIncludeHiddenSystemFiles_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles chkIncludeHiddenSystemFiles.CheckedChanged
         ' LoadFiles runs only while canLoad is set.
         If canLoad Then LoadFiles()

@@ -8,7 +8,6 @@ Imports Microsoft
 Imports Microsoft.Win32
 
 Partial Public Class frmMain
-    Inherits System.Windows.Forms.Form
 
 #Region " Encrypt Rijndael"
 

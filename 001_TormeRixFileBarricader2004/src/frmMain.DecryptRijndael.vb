@@ -6,7 +6,6 @@ Imports Microsoft.Win32
 Imports System.Windows.Forms
 
 Partial Public Class frmMain
-    Inherits System.Windows.Forms.Form
 
 #Region " DecryptRijndael "
 

@@ -1,13 +1,8 @@
 Imports System.Security.Cryptography
 
 Partial Public Class frmMain
-    Inherits System.Windows.Forms.Form
 
-#Region " Windows Form Designer generated code "
-
-#End Region
-
-#Region " Methods "
+#Region " Decrypt RC2 "
 
     Private Sub DecryptRC2(ByVal header As String)
 

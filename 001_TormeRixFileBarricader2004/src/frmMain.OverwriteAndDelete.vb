@@ -6,24 +6,6 @@ Imports TormeRix.FileBarricader2004.modVars
 Imports TormeRix.FileBarricader2004.modCrypto
 
 Partial Public Class frmMain
-    Inherits System.Windows.Forms.Form
-
-#Region " Windows Form Designer generated code "
-
-    Friend WithEvents grpFileInformation As System.Windows.Forms.GroupBox
-    Friend WithEvents grpSecurity As System.Windows.Forms.GroupBox
-    Friend WithEvents btnSecurityCancel As System.Windows.Forms.Button
-    Friend WithEvents btnSecurityNext As System.Windows.Forms.Button
-    Friend WithEvents rbnDES As System.Windows.Forms.RadioButton
-    Friend WithEvents rbnRC2 As System.Windows.Forms.RadioButton
-    Friend WithEvents rbnRijndael As System.Windows.Forms.RadioButton
-    Friend WithEvents rbnTripleDES As System.Windows.Forms.RadioButton
-    Friend WithEvents chkSecurityResetFileAttributes As System.Windows.Forms.CheckBox
-    Friend WithEvents rbnSecurity3Pass As System.Windows.Forms.RadioButton
-    Friend WithEvents rbnSecurity2Pass As System.Windows.Forms.RadioButton
-    Friend WithEvents rbnSecurity1Pass As System.Windows.Forms.RadioButton
-    Friend WithEvents chkSecurityOverwrite As System.Windows.Forms.CheckBox
-#End Region
 
 #Region " Overwrite Procedures "
 

@@ -2,133 +2,144 @@ Imports System.IO
 Imports System.Security.Cryptography
 
 Partial Public Class frmMain
-    Inherits System.Windows.Forms.Form
 
-#Region " Windows Form Designer generated code "
-
-#End Region
-
-    Private Sub DecryptDes(ByVal header As String)
+#Region " Decrypt TripleDES "
+    Private Sub DecryptTdes(ByVal header As String)
         success = False
-        fileStartTime = Now()
-        des = New DESCryptoServiceProvider
-        Dim theFile As New FileInfo(fileName)
-        Dim theShortFileName As String = theFile.Name
-        theFile = Nothing
-        AddAction("Decrypting " & theShortFileName & " with DES:", 0, fileName)
-        If File.Exists(fileName.Substring(0, fileName.Length - 4)) AndAlso overwriteNone Then
-            UpdateAction("Decrypting " & theShortFileName & " with DES:", 1)
-            fileEndTime = Now()
+
+        fileStartTime = Now
+        tdes = New System.Security.Cryptography.TripleDESCryptoServiceProvider
+        Dim newFileName As IO.FileInfo = New IO.FileInfo(fileName)
+        Dim newShortFileName As String = newFileName.Name
+        newFileName = Nothing
+
+        AddAction("Decrypting " & newShortFileName & " with TripleDES:", ActionType.Info, fileName)
+        If File.Exists(fileName.Substring(0, fileName.Length - 4)) AndAlso overwriteNone = True Then
+            UpdateAction("Decrypting " & newShortFileName & " with TripleDES:", ActionType.Error)
+            fileEndTime = Now
             UpdateStatus("Overwriting not allowed! " & fileEndTime.Subtract(fileStartTime).ToString)
             Exit Sub
-        ElseIf File.Exists(fileName.Substring(0, fileName.Length - 4)) And Not overwriteAll And Not tempDecrypt Then
-            Dim overwriteDialog As New frmDialog("The file '" & theShortFileName.Substring(0, theShortFileName.Length - 4) & "' already exists. Do you want to overwrite it?", "Overwrite")
-            overwriteDialog.ShowDialog()
-            Dim theResult As frmDialog.TheDialogResult = overwriteDialog.Result
-            overwriteDialog.Dispose()
-            Select Case theResult
+        End If
+
+        If File.Exists(fileName.Substring(0, fileName.Length - 4)) AndAlso overwriteAll = False AndAlso tempDecrypt = False Then
+            Dim myDialog As New frmDialog("The file '" & newShortFileName.Substring(0, newShortFileName.Length - 4) & "' already exists. Do you want to overwrite it?", "Overwrite")
+            myDialog.ShowDialog()
+            Dim myResult As frmDialog.TheDialogResult = myDialog.Result
+            myDialog.Dispose()
+            Select Case myResult
                 Case frmDialog.TheDialogResult.All
                     overwriteAll = True
                 Case frmDialog.TheDialogResult.Yes
+
                 Case frmDialog.TheDialogResult.No
-                    UpdateAction("Decrypting " & theShortFileName & " with DES:", 1)
-                    fileEndTime = Now()
+                    UpdateAction("Decrypting " & newShortFileName & " with TripleDES:", ActionType.Error)
+                    fileEndTime = Now
                     UpdateStatus("Overwriting not allowed! " & fileEndTime.Subtract(fileStartTime).ToString)
                     Exit Sub
                 Case frmDialog.TheDialogResult.None
                     overwriteNone = True
-                    UpdateAction("Decrypting " & theShortFileName & " with DES:", 1)
-                    fileEndTime = Now()
+                    UpdateAction("Decrypting " & newShortFileName & " with TripleDES:", ActionType.Error)
+                    fileEndTime = Now
                     UpdateStatus("Overwriting not allowed! " & fileEndTime.Subtract(fileStartTime).ToString)
                     Exit Sub
             End Select
         End If
+
         Array.Copy(password, key, key.Length)
-        des.Key = key
-        des.IV = Convert.FromBase64String(header.Substring(88, 24).Trim)
+        tdes.Key = key
+        tdes.IV = Convert.FromBase64String(header.Substring(88, 24).Trim)
+
         Try
-            inStream = New FileStream(fileName, FileMode.Open, FileAccess.Read)
+            inStream = New System.IO.FileStream(fileName, FileMode.Open, FileAccess.Read)
         Catch ex As Exception
-            UpdateAction("Decrypting " & theShortFileName & " with DES:", 1)
-            fileEndTime = Now()
+            UpdateAction("Decrypting " & newShortFileName & " with TripleDES:", ActionType.Error)
+            fileEndTime = Now
             UpdateStatus("Unable to open file for reading! " & ex.Message & " - " & fileEndTime.Subtract(fileStartTime).ToString)
             Exit Sub
         End Try
+
         totalFileLength = inStream.Length
         inStream.Position = header.Length
         totalBytesWritten = header.Length
-        allBytesWritten += header.Length
+        allBytesWritten = allBytesWritten + header.Length
+
         Try
-            If tempDecrypt Then
-                outStream = New FileStream(Path.GetTempPath & theShortFileName.Substring(0, theShortFileName.Length - 4), FileMode.OpenOrCreate, FileAccess.Write)
+            If tempDecrypt = True Then
+                outStream = New System.IO.FileStream(System.IO.Path.GetTempPath & newShortFileName.Substring(0, newShortFileName.Length - 4), FileMode.OpenOrCreate, FileAccess.Write)
             Else
-                outStream = New FileStream(fileName.Substring(0, fileName.Length - 4), FileMode.OpenOrCreate, FileAccess.Write)
+                outStream = New System.IO.FileStream(fileName.Substring(0, fileName.Length - 4), FileMode.OpenOrCreate, FileAccess.Write)
             End If
         Catch ex As Exception
             inStream.Close()
-            UpdateAction("Decrypting " & theShortFileName & " with DES:", 1)
-            fileEndTime = Now()
+            UpdateAction("Decrypting " & newShortFileName & " with TripleDES:", ActionType.Error)
+            fileEndTime = Now
             UpdateStatus("Unable to create output file! " & ex.Message & " - " & fileEndTime.Subtract(fileStartTime).ToString)
             Exit Sub
         End Try
+
         outStream.SetLength(0)
+
         Try
-            encStream = New CryptoStream(outStream, des.CreateDecryptor(), _
-                CryptoStreamMode.Write)
+            encStream = New System.Security.Cryptography.CryptoStream(outStream, tdes.CreateDecryptor(), CryptoStreamMode.Write)
         Catch ex As Exception
-            UpdateAction("Decrypting " & theShortFileName & " with DES:", 1)
-            fileEndTime = Now()
+            UpdateAction("Decrypting " & newShortFileName & " with TripleDES:", ActionType.Error)
+            fileEndTime = Now
             UpdateStatus("Unable to create decryption stream! " & ex.Message & " - " & fileEndTime.Subtract(fileStartTime).ToString)
             Exit Sub
         End Try
+
         If storage.Length - 1 <> Convert.ToInt32(cmbSecurityBufferSize.SelectedItem) * 1024 - 1 Then
             ReDim storage(Convert.ToInt32(cmbSecurityBufferSize.SelectedItem) * 1024 - 1)
         End If
-        If totalFileLength > 2147483647 Then
+        If totalFileLength > Int32.MaxValue Then
             pgbFile.Maximum = Convert.ToInt32(totalFileLength / 1024)
         Else
             pgbFile.Maximum = Convert.ToInt32(totalFileLength)
         End If
+
         Do While totalBytesWritten < totalFileLength
             Try
                 packageSize = inStream.Read(storage, 0, storage.Length)
                 encStream.Write(storage, 0, packageSize)
             Catch ex As Exception
-                AbortFile(des, "Decrypting " & theShortFileName & " with DES:", ex)
+                AbortFile(tdes, "Decrypting " & newShortFileName & " with TripleDES:", ex)
                 Exit Sub
             End Try
-            totalBytesWritten += packageSize
-            allBytesWritten += packageSize
-            If totalFileLength > 2147483647 Then
+            totalBytesWritten = totalBytesWritten + packageSize
+            allBytesWritten = allBytesWritten + packageSize
+
+            If totalFileLength > Int32.MaxValue Then
                 pgbFile.Value = Convert.ToInt32(totalBytesWritten / 1024)
             Else
                 pgbFile.Value = Convert.ToInt32(totalBytesWritten)
             End If
-            If allFilesLength > 2147483647 Then
+            If allFilesLength > Int32.MaxValue Then
                 pgbFiles.Value = Convert.ToInt32(allBytesWritten / 1024)
             Else
                 pgbFiles.Value = Convert.ToInt32(allBytesWritten)
             End If
-            fileEndTime = Now()
+
+            fileEndTime = Now
             kiloBytesPerSecond = Math.Round(totalBytesWritten / 1024 / fileEndTime.Subtract(fileStartTime).TotalSeconds, 2)
             If kiloBytesPerSecond = 0 Then
                 kiloBytesPerSecond = 1
             End If
-            timeLeft = TimeSpan.FromSeconds(Math.Round((totalFileLength - totalBytesWritten) / 1024 / kiloBytesPerSecond))
+            timeLeft = TimeSpan.FromSeconds(Math.Round(((totalFileLength - totalBytesWritten) / 1024) / kiloBytesPerSecond))
             If totalFileLength <= 1024 Then
-                lblFileProgress.Text = "Decrypting " & theShortFileName & ". " & totalBytesWritten & " of " & totalFileLength & " bytes done (" & ((totalBytesWritten / totalFileLength) * 100).ToString("##0.00") & " %) @ " & kiloBytesPerSecond.ToString("#,##0.00") & " KB/s - Time left: " & timeLeft.ToString.Substring(0, 8) & "."
+                lblFileProgress.Text = "Decrypting " & newShortFileName & ". " & totalBytesWritten & " of " & totalFileLength & " bytes done (" & ((totalBytesWritten / totalFileLength) * 100).ToString("##0.00") & " %) @ " & kiloBytesPerSecond.ToString("#,##0.00") & " KB/s - Time left: " & timeLeft.ToString.Substring(0, 8) & "."
             ElseIf totalFileLength / 1024 <= 1024 Then
-                lblFileProgress.Text = "Decrypting " & theShortFileName & ". " & (totalBytesWritten / 1024).ToString("#,##0.00") & " of " & (totalFileLength / 1024).ToString("#,##0.00") & " KB done (" & ((totalBytesWritten / totalFileLength) * 100).ToString("##0.00") & " %) @ " & kiloBytesPerSecond.ToString("#,##0.00") & " KB/s - Time left: " & timeLeft.ToString.Substring(0, 8) & "."
+                lblFileProgress.Text = "Decrypting " & newShortFileName & ". " & (totalBytesWritten / 1024).ToString("#,##0.00") & " of " & (totalFileLength / 1024).ToString("#,##0.00") & " KB done (" & ((totalBytesWritten / totalFileLength) * 100).ToString("##0.00") & " %) @ " & kiloBytesPerSecond.ToString("#,##0.00") & " KB/s - Time left: " & timeLeft.ToString.Substring(0, 8) & "."
             ElseIf totalFileLength / 1024 / 1024 <= 1024 Then
-                lblFileProgress.Text = "Decrypting " & theShortFileName & ". " & (totalBytesWritten / 1024 / 1024).ToString("#,##0.00") & " of " & (totalFileLength / 1024 / 1024).ToString("#,##0.00") & " MB done (" & ((totalBytesWritten / totalFileLength) * 100).ToString("##0.00") & " %) @ " & kiloBytesPerSecond.ToString("#,##0.00") & " KB/s - Time left: " & timeLeft.ToString.Substring(0, 8) & "."
+                lblFileProgress.Text = "Decrypting " & newShortFileName & ". " & (totalBytesWritten / 1024 / 1024).ToString("#,##0.00") & " of " & (totalFileLength / 1024 / 1024).ToString("#,##0.00") & " MB done (" & ((totalBytesWritten / totalFileLength) * 100).ToString("##0.00") & " %) @ " & kiloBytesPerSecond.ToString("#,##0.00") & " KB/s - Time left: " & timeLeft.ToString.Substring(0, 8) & "."
             ElseIf totalFileLength / 1024 / 1024 / 1024 <= 1024 Then
-                lblFileProgress.Text = "Decrypting " & theShortFileName & ". " & (totalBytesWritten / 1024 / 1024 / 1024).ToString("#,##0.00") & " of " & (totalFileLength / 1024 / 1024 / 1024).ToString("#,##0.00") & " GB done (" & ((totalBytesWritten / totalFileLength) * 100).ToString("##0.00") & " %) @ " & kiloBytesPerSecond.ToString("#,##0.00") & " KB/s - Time left: " & timeLeft.ToString.Substring(0, 8) & "."
+                lblFileProgress.Text = "Decrypting " & newShortFileName & ". " & (totalBytesWritten / 1024 / 1024 / 1024).ToString("#,##0.00") & " of " & (totalFileLength / 1024 / 1024 / 1024).ToString("#,##0.00") & " GB done (" & ((totalBytesWritten / totalFileLength) * 100).ToString("##0.00") & " %) @ " & kiloBytesPerSecond.ToString("#,##0.00") & " KB/s - Time left: " & timeLeft.ToString.Substring(0, 8) & "."
             End If
+
             kiloBytesPerSecond = Math.Round(allBytesWritten / 1024 / fileEndTime.Subtract(processStartTime).TotalSeconds, 2)
             If kiloBytesPerSecond = 0 Then
                 kiloBytesPerSecond = 1
             End If
-            timeLeft = TimeSpan.FromSeconds(Math.Round((allFilesLength - allBytesWritten) / 1024 / kiloBytesPerSecond))
+            timeLeft = TimeSpan.FromSeconds(Math.Round(((allFilesLength - allBytesWritten) / 1024) / kiloBytesPerSecond))
             If allFilesLength <= 1024 Then
                 lblFilesProgress.Text = allBytesWritten & " of " & allFilesLength & " total bytes done (" & ((allBytesWritten / allFilesLength) * 100).ToString("##0.00") & " %) @ " & kiloBytesPerSecond.ToString("#,##0.00") & " KB/s - Time left: " & timeLeft.ToString.Substring(0, 8) & ". "
             ElseIf allFilesLength / 1024 <= 1024 Then
@@ -138,21 +149,23 @@ Partial Public Class frmMain
             ElseIf allFilesLength / 1024 / 1024 / 1024 <= 1024 Then
                 lblFilesProgress.Text = (allBytesWritten / 1024 / 1024 / 1024).ToString("#,##0.00") & " of " & (allFilesLength / 1024 / 1024 / 1024).ToString("#,##0.00") & " total GB done (" & ((allBytesWritten / allFilesLength) * 100).ToString("##0.00") & " %) @ " & kiloBytesPerSecond.ToString("#,##0.00") & " KB/s - Time left: " & timeLeft.ToString.Substring(0, 8) & ". "
             End If
-            If cancel Then
+
+            If cancel = True Then
                 Try
                     encStream.Close()
                 Catch
                 End Try
                 outStream.Close()
                 inStream.Close()
-                des.Clear()
-                If tempDecrypt Then
-                    fileName = Path.GetTempPath & theShortFileName.Substring(0, theShortFileName.Length - 4)
+                tdes.Clear()
+                If tempDecrypt = True Then
+                    fileName = System.IO.Path.GetTempPath & newShortFileName.Substring(0, newShortFileName.Length - 4)
                 Else
                     fileName = fileName.Substring(0, fileName.Length - 4)
                 End If
-                UpdateAction("Decrypting " & theShortFileName & " with DES:", 1)
-                fileEndTime = Now()
+
+                UpdateAction("Decrypting " & newShortFileName & " with TripleDES:", ActionType.Error)
+                fileEndTime = Now
                 UpdateStatus("Cancelled! " & fileEndTime.Subtract(fileStartTime).ToString)
                 OverwriteFile()
                 DeleteFile()
@@ -164,18 +177,19 @@ Partial Public Class frmMain
             encStream.FlushFinalBlock()
             encStream.Close()
         Catch ex As Exception
-            AbortFile(des, "Decrypting " & theShortFileName & " with DES:", ex)
+            AbortFile(tdes, "Decrypting " & newShortFileName & " with TripleDES:", ex)
             Exit Sub
         End Try
         outStream.Close()
         inStream.Close()
-        des.Clear()
-        fileEndTime = Now()
+        tdes.Clear()
+        fileEndTime = Now
         UpdateStatus("Done! " & fileEndTime.Subtract(fileStartTime).ToString)
-        If tempDecrypt Then
-            fileName = Path.GetTempPath & theShortFileName.Substring(0, theShortFileName.Length - 4)
+        If tempDecrypt = True Then
+            fileName = System.IO.Path.GetTempPath & newShortFileName.Substring(0, newShortFileName.Length - 4)
         End If
         success = True
     End Sub
+#End Region
 
 End Class

@@ -3,7 +3,6 @@ Imports System.Drawing.Drawing2D
 Imports Microsoft.Win32
 
 Partial Public Class frmMain
-    Inherits System.Windows.Forms.Form
 
 #Region " Vars "
 

@@ -4,20 +4,9 @@ Imports System.Text
 Imports Microsoft.Win32
 
 Partial Public Class frmMain
-    Inherits System.Windows.Forms.Form
 
-#Region " Windows Form Designer generated code "
+#Region " Encrypt DES and RC2 "
 
-    Friend WithEvents txtPassword As System.Windows.Forms.TextBox
-#End Region
-    'Windows Form Designer generated code above this line
-
-
-#Region "  Encryption and Decryption "
-
-#Region "      RC2 "
-
-#Region "          Encrypt "
     Private Sub EncryptRC2()
         rc2 = New RC2CryptoServiceProvider
         EncryptWith(rc2, "RC2")
@@ -240,10 +229,6 @@ Partial Public Class frmMain
         DeleteFile()
         success = False
     End Sub
-#End Region
-
-#End Region
-
 #End Region
 
 End Class

@@ -9,14 +9,8 @@ Imports Microsoft.Win32.Registry
 Imports Microsoft.Win32.RegistryKey
 
 Partial Public Class frmMain
-    Inherits System.Windows.Forms.Form
 
-    Friend WithEvents grpFiles As System.Windows.Forms.GroupBox
-    Friend WithEvents btnFilesNext As System.Windows.Forms.Button
-    Friend WithEvents tvwFiles As System.Windows.Forms.TreeView
-    Friend WithEvents btnFilesCancel As System.Windows.Forms.Button
-
-#Region " Encryption "
+#Region " Decrypt, Delete and Finish "
   Private Sub DecryptFiles(ByVal parent As TreeNode)
     If parent Is Nothing Then Return
     If TypeOf parent.Tag Is FileInfo Then fileName = DirectCast(parent.Tag, FileInfo).FullName Else fileName = DirectCast(parent.Tag, DirectoryInfo).FullName

@@ -3,9 +3,6 @@ Imports System.Text
 Imports System.Security.Cryptography
 
 Partial Public Class frmMain
-    Inherits System.Windows.Forms.Form
-
-#Region " Subs "
 
 #Region " Encrypt TripleDES "
 
@@ -206,12 +203,6 @@ Partial Public Class frmMain
         UpdateStatus("Done! " + fileEndTime.Subtract(fileStartTime).ToString())
         success = True
     End Sub
-
-#End Region
-
-#End Region
-
-#Region " Declarations "
 
 #End Region
 
