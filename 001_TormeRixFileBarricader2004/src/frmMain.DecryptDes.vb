@@ -10,9 +10,9 @@ Partial Public Class frmMain
         Dim theFile As New FileInfo(fileName)
         Dim theShortFileName As String = theFile.Name
         theFile = Nothing
-        AddAction("Decrypting " & theShortFileName & " with DES:", 0, fileName)
+        AddAction("Decrypting " & theShortFileName & " with DES:", ActionType.Info, fileName)
         If File.Exists(fileName.Substring(0, fileName.Length - 4)) AndAlso overwriteNone Then
-            UpdateAction("Decrypting " & theShortFileName & " with DES:", 1)
+            UpdateAction("Decrypting " & theShortFileName & " with DES:", ActionType.Error)
             fileEndTime = Now()
             UpdateStatus("Overwriting not allowed! " & fileEndTime.Subtract(fileStartTime).ToString)
             Exit Sub
@@ -26,13 +26,13 @@ Partial Public Class frmMain
                     overwriteAll = True
                 Case frmDialog.TheDialogResult.Yes
                 Case frmDialog.TheDialogResult.No
-                    UpdateAction("Decrypting " & theShortFileName & " with DES:", 1)
+                    UpdateAction("Decrypting " & theShortFileName & " with DES:", ActionType.Error)
                     fileEndTime = Now()
                     UpdateStatus("Overwriting not allowed! " & fileEndTime.Subtract(fileStartTime).ToString)
                     Exit Sub
                 Case frmDialog.TheDialogResult.None
                     overwriteNone = True
-                    UpdateAction("Decrypting " & theShortFileName & " with DES:", 1)
+                    UpdateAction("Decrypting " & theShortFileName & " with DES:", ActionType.Error)
                     fileEndTime = Now()
                     UpdateStatus("Overwriting not allowed! " & fileEndTime.Subtract(fileStartTime).ToString)
                     Exit Sub
@@ -44,7 +44,7 @@ Partial Public Class frmMain
         Try
             inStream = New FileStream(fileName, FileMode.Open, FileAccess.Read)
         Catch ex As Exception
-            UpdateAction("Decrypting " & theShortFileName & " with DES:", 1)
+            UpdateAction("Decrypting " & theShortFileName & " with DES:", ActionType.Error)
             fileEndTime = Now()
             UpdateStatus("Unable to open file for reading! " & ex.Message & " - " & fileEndTime.Subtract(fileStartTime).ToString)
             Exit Sub
@@ -61,7 +61,7 @@ Partial Public Class frmMain
             End If
         Catch ex As Exception
             inStream.Close()
-            UpdateAction("Decrypting " & theShortFileName & " with DES:", 1)
+            UpdateAction("Decrypting " & theShortFileName & " with DES:", ActionType.Error)
             fileEndTime = Now()
             UpdateStatus("Unable to create output file! " & ex.Message & " - " & fileEndTime.Subtract(fileStartTime).ToString)
             Exit Sub
@@ -71,7 +71,7 @@ Partial Public Class frmMain
             encStream = New CryptoStream(outStream, des.CreateDecryptor(), _
                 CryptoStreamMode.Write)
         Catch ex As Exception
-            UpdateAction("Decrypting " & theShortFileName & " with DES:", 1)
+            UpdateAction("Decrypting " & theShortFileName & " with DES:", ActionType.Error)
             fileEndTime = Now()
             UpdateStatus("Unable to create decryption stream! " & ex.Message & " - " & fileEndTime.Subtract(fileStartTime).ToString)
             Exit Sub
@@ -79,7 +79,7 @@ Partial Public Class frmMain
         If storage.Length - 1 <> Convert.ToInt32(cmbSecurityBufferSize.SelectedItem) * 1024 - 1 Then
             ReDim storage(Convert.ToInt32(cmbSecurityBufferSize.SelectedItem) * 1024 - 1)
         End If
-        If totalFileLength > 2147483647 Then
+        If totalFileLength > Integer.MaxValue Then
             pgbFile.Maximum = Convert.ToInt32(totalFileLength / 1024)
         Else
             pgbFile.Maximum = Convert.ToInt32(totalFileLength)
@@ -94,12 +94,12 @@ Partial Public Class frmMain
             End Try
             totalBytesWritten += packageSize
             allBytesWritten += packageSize
-            If totalFileLength > 2147483647 Then
+            If totalFileLength > Integer.MaxValue Then
                 pgbFile.Value = Convert.ToInt32(totalBytesWritten / 1024)
             Else
                 pgbFile.Value = Convert.ToInt32(totalBytesWritten)
             End If
-            If allFilesLength > 2147483647 Then
+            If allFilesLength > Integer.MaxValue Then
                 pgbFiles.Value = Convert.ToInt32(allBytesWritten / 1024)
             Else
                 pgbFiles.Value = Convert.ToInt32(allBytesWritten)
@@ -146,7 +146,7 @@ Partial Public Class frmMain
                 Else
                     fileName = fileName.Substring(0, fileName.Length - 4)
                 End If
-                UpdateAction("Decrypting " & theShortFileName & " with DES:", 1)
+                UpdateAction("Decrypting " & theShortFileName & " with DES:", ActionType.Error)
                 fileEndTime = Now()
                 UpdateStatus("Cancelled! " & fileEndTime.Subtract(fileStartTime).ToString)
                 OverwriteFile()

@@ -21,13 +21,13 @@ Partial Public Class frmMain
         fileInfo = Nothing
 
         ' Update action list
-        AddAction("Decrypting " & name & " with RC2:", 0, fileName)
+        AddAction("Decrypting " & name & " with RC2:", ActionType.Info, fileName)
 
         ' Don't overwrite files if user does not want it
         If IO.File.Exists(fileName.Substring(0, fileName.Length - 4)) AndAlso overwriteNone Then
 
             ' Update action list
-            UpdateAction("Decrypting " & name & " with RC2:", 1)
+            UpdateAction("Decrypting " & name & " with RC2:", ActionType.Error)
 
             ' Create status message 
             fileEndTime = Now
@@ -52,7 +52,7 @@ Partial Public Class frmMain
 
                 Case frmDialog.TheDialogResult.No
                     ' Update action list
-                    UpdateAction("Decrypting " & name & " with RC2:", 1)
+                    UpdateAction("Decrypting " & name & " with RC2:", ActionType.Error)
 
                     ' Create status message and exit sub
                     fileEndTime = Now
@@ -64,7 +64,7 @@ Partial Public Class frmMain
                     overwriteNone = True
 
                     ' Update action list
-                    UpdateAction("Decrypting " & name & " with RC2:", 1)
+                    UpdateAction("Decrypting " & name & " with RC2:", ActionType.Error)
 
                     ' Create status message and exit sub
                     fileEndTime = Now
@@ -90,7 +90,7 @@ Partial Public Class frmMain
         Catch ex As Exception
 
             ' Update action list
-            UpdateAction("Decrypting " & name & " with RC2:", 1)
+            UpdateAction("Decrypting " & name & " with RC2:", ActionType.Error)
 
             ' Create status message 
             fileEndTime = Now
@@ -119,7 +119,7 @@ Partial Public Class frmMain
         Catch ex As Exception
             inStream.Close()
             ' Update action list
-            UpdateAction("Decrypting " & name & " with RC2:", 1)
+            UpdateAction("Decrypting " & name & " with RC2:", ActionType.Error)
 
             ' Create status message 
             fileEndTime = Now
@@ -133,7 +133,7 @@ Partial Public Class frmMain
             encStream = New CryptoStream(outStream, rc2.CreateDecryptor, CryptoStreamMode.Write)
         Catch ex As Exception
             ' Update action list
-            UpdateAction("Decrypting " & name & " with RC2:", 1)
+            UpdateAction("Decrypting " & name & " with RC2:", ActionType.Error)
 
             ' Create status message 
             fileEndTime = Now
@@ -233,7 +233,7 @@ Partial Public Class frmMain
                 End If
 
                 ' Update action list
-                UpdateAction("Decrypting " & name & " with RC2:", 1)
+                UpdateAction("Decrypting " & name & " with RC2:", ActionType.Error)
 
                 ' Create status message 
                 fileEndTime = Now

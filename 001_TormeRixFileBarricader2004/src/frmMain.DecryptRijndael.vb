@@ -30,11 +30,11 @@ Partial Public Class frmMain
         fi = Nothing
 
         ' Update status
-        AddAction("Decrypting " & shortName & " with Rijndael (AES):", 0, fileName)
+        AddAction("Decrypting " & shortName & " with Rijndael (AES):", ActionType.Info, fileName)
 
         ' Check if output file exists and don't overwrite
         If File.Exists(fileName.Substring(0, fileName.Length - 4)) AndAlso overwriteNone Then
-            UpdateAction("Decrypting " & shortName & " with Rijndael (AES):", 1)
+            UpdateAction("Decrypting " & shortName & " with Rijndael (AES):", ActionType.Error)
             fileEndTime = Now
             UpdateStatus("Overwriting not allowed! " & fileEndTime.Subtract(fileStartTime).ToString)
             Exit Sub
@@ -60,13 +60,13 @@ Partial Public Class frmMain
                 ' Yes falls through and overwrites this one file only.
                 Case frmDialog.TheDialogResult.Yes
                 Case frmDialog.TheDialogResult.No
-                    UpdateAction("Decrypting " & shortName & " with Rijndael (AES):", 1)
+                    UpdateAction("Decrypting " & shortName & " with Rijndael (AES):", ActionType.Error)
                     fileEndTime = Now
                     UpdateStatus("Overwriting not allowed! " & fileEndTime.Subtract(fileStartTime).ToString)
                     Exit Sub
                 Case frmDialog.TheDialogResult.None
                     overwriteNone = True
-                    UpdateAction("Decrypting " & shortName & " with Rijndael (AES):", 1)
+                    UpdateAction("Decrypting " & shortName & " with Rijndael (AES):", ActionType.Error)
                     fileEndTime = Now
                     UpdateStatus("Overwriting not allowed! " & fileEndTime.Subtract(fileStartTime).ToString)
                     Exit Sub
@@ -88,7 +88,7 @@ Partial Public Class frmMain
         Try
             inStream = New FileStream(fileName, FileMode.Open, FileAccess.Read)
         Catch ex As Exception
-            UpdateAction("Decrypting " & shortName & " with Rijndael (AES):", 1)
+            UpdateAction("Decrypting " & shortName & " with Rijndael (AES):", ActionType.Error)
             fileEndTime = Now
             UpdateStatus("Unable to open file for reading! " & ex.Message & " - " & fileEndTime.Subtract(fileStartTime).ToString)
             Exit Sub
@@ -113,7 +113,7 @@ Partial Public Class frmMain
         Catch ex As Exception
             ' Only inStream is open at this point, so it is the only one closed.
             inStream.Close()
-            UpdateAction("Decrypting " & shortName & " with Rijndael (AES):", 1)
+            UpdateAction("Decrypting " & shortName & " with Rijndael (AES):", ActionType.Error)
             fileEndTime = Now
             UpdateStatus("Unable to create output file! " & ex.Message & " - " & fileEndTime.Subtract(fileStartTime).ToString)
             Exit Sub
@@ -128,7 +128,7 @@ Partial Public Class frmMain
         Catch ex As Exception
             outStream.Close()
             inStream.Close()
-            UpdateAction("Decrypting " & shortName & " with Rijndael (AES):", 1)
+            UpdateAction("Decrypting " & shortName & " with Rijndael (AES):", ActionType.Error)
             fileEndTime = Now
             UpdateStatus("Unable to create decryption stream! " & ex.Message & " - " & fileEndTime.Subtract(fileStartTime).ToString)
             Exit Sub
@@ -227,7 +227,7 @@ Partial Public Class frmMain
                 Else
                     fileName = fileName.Substring(0, fileName.Length - 4)
                 End If
-                UpdateAction("Decrypting " & shortName & " with Rijndael (AES):", 1)
+                UpdateAction("Decrypting " & shortName & " with Rijndael (AES):", ActionType.Error)
                 fileEndTime = Now
                 UpdateStatus("Cancelled! " & fileEndTime.Subtract(fileStartTime).ToString)
                 OverwriteFile()

@@ -28,10 +28,10 @@ Partial Public Class frmMain
         Dim fi As New FileInfo(fileName)
         Dim fiName As String = fi.Name
         fi = Nothing
-        AddAction("Encrypting " & fiName & " with " & algorithmName & ":", 0, fileName)
+        AddAction("Encrypting " & fiName & " with " & algorithmName & ":", ActionType.Info, fileName)
 
         If File.Exists(fileName & ".fbx") AndAlso overwriteNone Then
-            UpdateAction("Encrypting " & fiName & " with " & algorithmName & ":", 1)
+            UpdateAction("Encrypting " & fiName & " with " & algorithmName & ":", ActionType.Error)
             fileEndTime = Now
             UpdateStatus("Overwriting not allowed! " & fileEndTime.Subtract(fileStartTime).ToString)
             Exit Sub
@@ -47,13 +47,13 @@ Partial Public Class frmMain
                     overwriteAll = True
                 Case frmDialog.TheDialogResult.Yes
                 Case frmDialog.TheDialogResult.No
-                    UpdateAction("Encrypting " & fiName & " with " & algorithmName & ":", 1)
+                    UpdateAction("Encrypting " & fiName & " with " & algorithmName & ":", ActionType.Error)
                     fileEndTime = Now
                     UpdateStatus("Overwriting not allowed! " & fileEndTime.Subtract(fileStartTime).ToString)
                     Exit Sub
                 Case frmDialog.TheDialogResult.None
                     overwriteNone = True
-                    UpdateAction("Encrypting " & fiName & " with " & algorithmName & ":", 1)
+                    UpdateAction("Encrypting " & fiName & " with " & algorithmName & ":", ActionType.Error)
                     fileEndTime = Now
                     UpdateStatus("Overwriting not allowed! " & fileEndTime.Subtract(fileStartTime).ToString)
                     Exit Sub
@@ -72,7 +72,7 @@ Partial Public Class frmMain
         Try
             inStream = New FileStream(fileName, FileMode.Open, FileAccess.Read)
         Catch ex As Exception
-            UpdateAction("Encrypting " & fiName & " with " & algorithmName & ":", 1)
+            UpdateAction("Encrypting " & fiName & " with " & algorithmName & ":", ActionType.Error)
             fileEndTime = Now
             UpdateStatus("Unable to open file for reading! " & ex.Message & " - " & fileEndTime.Subtract(fileStartTime).ToString)
             Exit Sub
@@ -82,7 +82,7 @@ Partial Public Class frmMain
             outStream = New FileStream(fileName & ".fbx", FileMode.Create, FileAccess.Write)
         Catch exa As Exception
             inStream.Close()
-            UpdateAction("Encrypting " & fiName & " with " & algorithmName & ":", 1)
+            UpdateAction("Encrypting " & fiName & " with " & algorithmName & ":", ActionType.Error)
             fileEndTime = Now
             UpdateStatus("Unable to create output file! " & exa.Message & " - " & fileEndTime.Subtract(fileStartTime).ToString)
             Exit Sub
@@ -97,7 +97,7 @@ Partial Public Class frmMain
         Catch exb As Exception
             outStream.Close()
             inStream.Close()
-            UpdateAction("Encrypting " & fiName & " with " & algorithmName & ":", 1)
+            UpdateAction("Encrypting " & fiName & " with " & algorithmName & ":", ActionType.Error)
             fileEndTime = Now
             UpdateStatus("Unable to create encryption stream! " & exb.Message & " - " & fileEndTime.Subtract(fileStartTime).ToString)
             Exit Sub
@@ -171,7 +171,7 @@ Partial Public Class frmMain
                 inStream.Close()
                 provider.Clear()
                 fileName &= ".fbx"
-                UpdateAction("Encrypting " & fiName & " with " & algorithmName & ":", 1)
+                UpdateAction("Encrypting " & fiName & " with " & algorithmName & ":", ActionType.Error)
                 fileEndTime = Now
                 UpdateStatus("Cancelled! " & fileEndTime.Subtract(fileStartTime).ToString)
                 DeleteFile()
@@ -213,7 +213,7 @@ Partial Public Class frmMain
         End Try
         inStream.Close()
         provider.Clear()
-        UpdateAction(actionText, 1)
+        UpdateAction(actionText, ActionType.Error)
         fileEndTime = Now
         UpdateStatus("An error has occurred! " & fileError.Message & " - " & fileEndTime.Subtract(fileStartTime).ToString)
         If action = "encrypt" Then
@@ -223,7 +223,7 @@ Partial Public Class frmMain
             If tempDecrypt Then fileName = Path.GetTempPath & Path.GetFileName(fileName)
             ' The overwrite is work the total did not count, so the files bar makes room for it.
             allFilesLength += New FileInfo(fileName).Length
-            If allFilesLength > 2147483647 Then pgbFiles.Maximum = CType((allFilesLength / 1024), Int32) Else pgbFiles.Maximum = CType(allFilesLength, Int32)
+            If allFilesLength > Integer.MaxValue Then pgbFiles.Maximum = allFilesLength / 1024 Else pgbFiles.Maximum = allFilesLength
             OverwriteFile()
         End If
         DeleteFile()

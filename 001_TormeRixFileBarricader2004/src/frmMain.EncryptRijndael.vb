@@ -20,9 +20,9 @@ Partial Public Class frmMain
         Dim strCurrentFileName As String = currentFileInfo.Name
         currentFileInfo = Nothing
 
-        Me.AddAction("Encrypting " & strCurrentFileName & " with Rijndael (AES):", 0, fileName)
+        Me.AddAction("Encrypting " & strCurrentFileName & " with Rijndael (AES):", ActionType.Info, fileName)
         If File.Exists(fileName & ".fbx") AndAlso overwriteNone Then
-            Me.UpdateAction("Encrypting " & strCurrentFileName & " with Rijndael (AES):", 1)
+            Me.UpdateAction("Encrypting " & strCurrentFileName & " with Rijndael (AES):", ActionType.Error)
             fileEndTime = Now()
             Me.UpdateStatus("Overwriting not allowed! " & fileEndTime.Subtract(fileStartTime).ToString)
             Exit Sub
@@ -38,12 +38,12 @@ Partial Public Class frmMain
                     overwriteAll = True
                 Case frmDialog.TheDialogResult.None
                     overwriteNone = True
-                    Me.UpdateAction("Encrypting " & strCurrentFileName & " with Rijndael (AES):", 1)
+                    Me.UpdateAction("Encrypting " & strCurrentFileName & " with Rijndael (AES):", ActionType.Error)
                     fileEndTime = Now()
                     Me.UpdateStatus("Overwriting not allowed! " & fileEndTime.Subtract(fileStartTime).ToString)
                     Exit Sub
                 Case frmDialog.TheDialogResult.No
-                    Me.UpdateAction("Encrypting " & strCurrentFileName & " with Rijndael (AES):", 1)
+                    Me.UpdateAction("Encrypting " & strCurrentFileName & " with Rijndael (AES):", ActionType.Error)
                     fileEndTime = Now()
                     Me.UpdateStatus("Overwriting not allowed! " & fileEndTime.Subtract(fileStartTime).ToString)
                     Exit Sub
@@ -62,7 +62,7 @@ Partial Public Class frmMain
         Try
             inStream = New FileStream(fileName, FileMode.Open, FileAccess.Read)
         Catch generatedExceptionName As Exception
-            Me.UpdateAction("Encrypting " & strCurrentFileName & " with Rijndael (AES):", 1)
+            Me.UpdateAction("Encrypting " & strCurrentFileName & " with Rijndael (AES):", ActionType.Error)
             fileEndTime = Now()
             Me.UpdateStatus("Unable to open file for reading! " & generatedExceptionName.Message & " - " & fileEndTime.Subtract(fileStartTime).ToString)
             Exit Sub
@@ -74,7 +74,7 @@ Partial Public Class frmMain
             outStream = New FileStream(fileName & ".fbx", FileMode.OpenOrCreate, FileAccess.Write)
         Catch generatedExceptionName As Exception
             inStream.Close()
-            Me.UpdateAction("Encrypting " & strCurrentFileName & " with Rijndael (AES):", 1)
+            Me.UpdateAction("Encrypting " & strCurrentFileName & " with Rijndael (AES):", ActionType.Error)
             fileEndTime = Now()
             Me.UpdateStatus("Unable to create output file! " & generatedExceptionName.Message & " - " & fileEndTime.Subtract(fileStartTime).ToString)
             Exit Sub
@@ -89,7 +89,7 @@ Partial Public Class frmMain
         Try
             encStream = New CryptoStream(outStream, rijndael.CreateEncryptor(), CryptoStreamMode.Write)
         Catch generatedExceptionName As Exception
-            Me.UpdateAction("Encrypting " & strCurrentFileName & " with Rijndael (AES):", 1)
+            Me.UpdateAction("Encrypting " & strCurrentFileName & " with Rijndael (AES):", ActionType.Error)
             fileEndTime = Now()
             Me.UpdateStatus("Unable to create encryption stream! " & generatedExceptionName.Message & " - " & fileEndTime.Subtract(fileStartTime).ToString)
             Exit Sub
@@ -99,7 +99,7 @@ Partial Public Class frmMain
             ReDim storage(Convert.ToInt32(Me.cmbSecurityBufferSize.SelectedItem) * 1024 - 1)
         End If
 
-        If totalFileLength > 2147483647 Then
+        If totalFileLength > Integer.MaxValue Then
             pgbFile.Maximum = Convert.ToInt32(totalFileLength / 1024)
         Else
             pgbFile.Maximum = Convert.ToInt32(totalFileLength)
@@ -116,12 +116,12 @@ Partial Public Class frmMain
             totalBytesWritten = totalBytesWritten + (packageSize)
             allBytesWritten = allBytesWritten + (packageSize)
 
-            If totalFileLength > 2147483647 Then
+            If totalFileLength > Integer.MaxValue Then
                 pgbFile.Value = Convert.ToInt32(totalBytesWritten / 1024)
             Else
                 pgbFile.Value = Convert.ToInt32(totalBytesWritten)
             End If
-            If allFilesLength > 2147483647 Then
+            If allFilesLength > Integer.MaxValue Then
                 pgbFiles.Value = Convert.ToInt32(allBytesWritten / 1024)
             Else
                 pgbFiles.Value = Convert.ToInt32(allBytesWritten)
@@ -168,7 +168,7 @@ Partial Public Class frmMain
 
                 fileName = fileName & ".fbx"
 
-                Me.UpdateAction("Encrypting " & strCurrentFileName & " with Rijndael (AES):", 1)
+                Me.UpdateAction("Encrypting " & strCurrentFileName & " with Rijndael (AES):", ActionType.Error)
 
                 fileEndTime = Now()
                 Me.UpdateStatus("Cancelled! " & fileEndTime.Subtract(fileStartTime).ToString)

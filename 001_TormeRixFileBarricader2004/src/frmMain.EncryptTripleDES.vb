@@ -13,9 +13,9 @@ Partial Public Class frmMain
         Dim fi As FileInfo = New FileInfo(fileName)
         Dim fileShortName As String = fi.Name
         fi = Nothing
-        AddAction("Encrypting " + fileShortName + " with TripleDES:", 0, fileName)
+        AddAction("Encrypting " + fileShortName + " with TripleDES:", ActionType.Info, fileName)
         If File.Exists(fileName + ".fbx") AndAlso overwriteNone Then
-            UpdateAction("Encrypting " + fileShortName + " with TripleDES:", 1)
+            UpdateAction("Encrypting " + fileShortName + " with TripleDES:", ActionType.Error)
             fileEndTime = Now
             UpdateStatus("Overwriting not allowed! " + fileEndTime.Subtract(fileStartTime).ToString())
             Exit Sub
@@ -30,13 +30,13 @@ Partial Public Class frmMain
                     overwriteAll = True
                 Case frmDialog.TheDialogResult.Yes
                 Case frmDialog.TheDialogResult.No
-                    UpdateAction("Encrypting " + fileShortName + " with TripleDES:", 1)
+                    UpdateAction("Encrypting " + fileShortName + " with TripleDES:", ActionType.Error)
                     fileEndTime = Now
                     UpdateStatus("Overwriting not allowed! " + fileEndTime.Subtract(fileStartTime).ToString())
                     Exit Sub
                 Case frmDialog.TheDialogResult.None
                     overwriteNone = True
-                    UpdateAction("Encrypting " + fileShortName + " with TripleDES:", 1)
+                    UpdateAction("Encrypting " + fileShortName + " with TripleDES:", ActionType.Error)
                     fileEndTime = Now
                     UpdateStatus("Overwriting not allowed! " + fileEndTime.Subtract(fileStartTime).ToString())
                     Exit Sub
@@ -52,7 +52,7 @@ Partial Public Class frmMain
         Try
             inStream = New FileStream(fileName, FileMode.Open, FileAccess.Read)
         Catch ex As Exception
-            UpdateAction("Encrypting " + fileShortName + " with TripleDES:", 1)
+            UpdateAction("Encrypting " + fileShortName + " with TripleDES:", ActionType.Error)
             fileEndTime = Now
             UpdateStatus("Unable to open file for reading! " + ex.Message + " - " + fileEndTime.Subtract(fileStartTime).ToString())
             Exit Sub
@@ -62,7 +62,7 @@ Partial Public Class frmMain
             outStream = New FileStream(fileName + ".fbx", FileMode.OpenOrCreate, FileAccess.Write)
         Catch ex As Exception
             inStream.Close()
-            UpdateAction("Encrypting " + fileShortName + " with TripleDES:", 1)
+            UpdateAction("Encrypting " + fileShortName + " with TripleDES:", ActionType.Error)
             fileEndTime = Now
             UpdateStatus("Unable to create output file! " + ex.Message + " - " + fileEndTime.Subtract(fileStartTime).ToString())
             Exit Sub
@@ -74,7 +74,7 @@ Partial Public Class frmMain
         Try
             encStream = New CryptoStream(outStream, tdes.CreateEncryptor(), CryptoStreamMode.Write)
         Catch ex As Exception
-            UpdateAction("Encrypting " + fileShortName + " with TripleDES:", 1)
+            UpdateAction("Encrypting " + fileShortName + " with TripleDES:", ActionType.Error)
             fileEndTime = Now
             UpdateStatus("Unable to create encryption stream! " + ex.Message + " - " + fileEndTime.Subtract(fileStartTime).ToString())
             Exit Sub
@@ -82,7 +82,7 @@ Partial Public Class frmMain
         If storage.Length - 1 <> (Convert.ToInt32(cmbSecurityBufferSize.SelectedItem) * 1024) - 1 Then
             ReDim storage(Convert.ToInt32(cmbSecurityBufferSize.SelectedItem) * 1024 - 1)
         End If
-        If totalFileLength > 2147483647 Then
+        If totalFileLength > Integer.MaxValue Then
             pgbFile.Maximum = Convert.ToInt32(totalFileLength / 1024)
         Else
             pgbFile.Maximum = Convert.ToInt32(totalFileLength)
@@ -97,12 +97,12 @@ Partial Public Class frmMain
             End Try
             totalBytesWritten += packageSize
             allBytesWritten += packageSize
-            If totalFileLength > 2147483647 Then
+            If totalFileLength > Integer.MaxValue Then
                 pgbFile.Value = Convert.ToInt32(totalBytesWritten / 1024)
             Else
                 pgbFile.Value = Convert.ToInt32(totalBytesWritten)
             End If
-            If allFilesLength > 2147483647 Then
+            If allFilesLength > Integer.MaxValue Then
                 pgbFiles.Value = Convert.ToInt32(allBytesWritten / 1024)
             Else
                 pgbFiles.Value = Convert.ToInt32(allBytesWritten)
@@ -181,7 +181,7 @@ Partial Public Class frmMain
                 inStream.Close()
                 tdes.Clear()
                 fileName += ".fbx"
-                UpdateAction("Encrypting " + fileShortName + " with TripleDES:", 1)
+                UpdateAction("Encrypting " + fileShortName + " with TripleDES:", ActionType.Error)
                 fileEndTime = Now
                 UpdateStatus("Cancelled! " + fileEndTime.Subtract(fileStartTime).ToString())
                 DeleteFile()

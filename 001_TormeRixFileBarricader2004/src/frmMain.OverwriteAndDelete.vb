@@ -21,16 +21,16 @@ Partial Public Class frmMain
         fileInformation = New FileInfo(fileName)
         tempString = fileInformation.Name
         fileInformation = Nothing
-        AddAction("Overwriting " & tempString & ":", 0, fileName)
+        AddAction("Overwriting " & tempString & ":", ActionType.Info, fileName)
         fileHandle = CreateFile(fileName, FileAccessA.GENERIC_WRITE, FileSharing.ReadWrite, 0, CreationDisposition.OPEN_EXISTING, FlagsAndAttributes.FILE_FLAG_WRITE_THROUGH, 0)
         If fileHandle.ToInt32 < 1 Then
-            UpdateAction("The file could not be opened for overwriting!", 1)
+            UpdateAction("The file could not be opened for overwriting!", ActionType.Error)
             Exit Sub
         End If
         Try
             outStream = New FileStream(fileHandle, FileAccess.ReadWrite)
         Catch fileError As Exception
-            UpdateAction("Overwriting " & tempString & ":", 1)
+            UpdateAction("Overwriting " & tempString & ":", ActionType.Error)
             fileEndTime = Now
             UpdateStatus("The file could not be opened for overwriting! " & fileError.Message & " - " & fileEndTime.Subtract(fileStartTime).ToString)
             Exit Sub
@@ -60,7 +60,7 @@ Partial Public Class frmMain
                 Catch
                 End Try
                 CloseHandle(fileHandle)
-                UpdateAction("Overwriting " & tempString & ":", 1)
+                UpdateAction("Overwriting " & tempString & ":", ActionType.Error)
                 fileEndTime = Now
                 UpdateStatus("The file could not be overwritten! " & fileError.Message & " - " & fileEndTime.Subtract(fileStartTime).ToString)
                 Exit Sub
@@ -113,7 +113,7 @@ Partial Public Class frmMain
             If cancel AndAlso Not tempDecrypt AndAlso action = "delete" Then
                 outStream.Close()
                 CloseHandle(fileHandle)
-                UpdateAction("Overwriting " & tempString & ":", 0)
+                UpdateAction("Overwriting " & tempString & ":", ActionType.Info)
                 fileEndTime = Now
                 UpdateStatus("Cancelled! " & fileEndTime.Subtract(fileStartTime).ToString)
                 If storage.Length - 1 <> (Convert.ToInt32(cmbDeleteBufferSize.SelectedItem) * 1024) - 1 Then
@@ -146,7 +146,7 @@ Partial Public Class frmMain
         tempString = fileInformation.Name
         randomNumberGenerator = randomNumberGenerator.Create
         ReDim storage(fileInformation.Name.Length - 1)
-        AddAction("Deleting file " & fileInformation.Name & ":", 0, fileName)
+        AddAction("Deleting file " & fileInformation.Name & ":", ActionType.Info, fileName)
         fileInformation = Nothing
         maxNumber = 26
         Dim volume As String
@@ -176,7 +176,7 @@ Partial Public Class frmMain
                 Rename(fileName, fileInformation.DirectoryName & "\" & tempString2)
                 fileName = fileInformation.DirectoryName & "\" & tempString2
             Catch
-                UpdateAction("Unable to rename " & tempString & "!", 2)
+                UpdateAction("Unable to rename " & tempString & "!", ActionType.Warning)
             End Try
             fileInformation = Nothing
         Next i
@@ -185,7 +185,7 @@ Partial Public Class frmMain
             fileInformation.Delete()
             success = True
         Catch
-            UpdateAction("Unable to delete " & tempString & "! Please do so manually.", 1)
+            UpdateAction("Unable to delete " & tempString & "! Please do so manually.", ActionType.Error)
         End Try
         fileInformation = Nothing
         randomNumberGenerator = Nothing
@@ -203,7 +203,7 @@ Partial Public Class frmMain
         dirInformation = New DirectoryInfo(folderName)
         randomNumberGenerator = randomNumberGenerator.Create
         ReDim storage(dirInformation.Name.Length - 1)
-        AddAction("Deleting folder " & dirInformation.Name & ":", 0, folderName)
+        AddAction("Deleting folder " & dirInformation.Name & ":", ActionType.Info, folderName)
         dirInformation = Nothing
         maxNumber = 26
         Dim volume As String
@@ -233,7 +233,7 @@ Partial Public Class frmMain
                 Rename(folderName, dirInformation.Parent.FullName & "\" & tempString2)
                 folderName = dirInformation.Parent.FullName & "\" & tempString2
             Catch fileError As Exception
-                UpdateAction("Unable to rename " & folderName & " to " & dirInformation.Parent.FullName & "\" & tempString2 & "! " & fileError.Message, 2)
+                UpdateAction("Unable to rename " & folderName & " to " & dirInformation.Parent.FullName & "\" & tempString2 & "! " & fileError.Message, ActionType.Warning)
             End Try
             dirInformation = Nothing
         Next i
@@ -245,7 +245,7 @@ Partial Public Class frmMain
             dirInformation.Delete()
             success = True
         Catch fileError As Exception
-            UpdateAction("Unable to delete folder! " & fileError.Message, 1)
+            UpdateAction("Unable to delete folder! " & fileError.Message, ActionType.Error)
         End Try
         dirInformation = Nothing
         randomNumberGenerator = Nothing
@@ -271,7 +271,7 @@ Partial Public Class frmMain
             If Not DeleteThisFolder Then Exit Sub
             dirInfo = CType(node.Tag, DirectoryInfo)
             If chkDeleteResetFileAttributes.Checked Then
-                dirInfo.Attributes = CType(FileAttributes.Directory Or FileAttributes.Archive, FileAttributes)
+                dirInfo.Attributes = FileAttributes.Directory Or FileAttributes.Archive
             End If
             If dirInfo.GetFiles.Length = 0 AndAlso dirInfo.GetDirectories.Length = 0 Then
                 DeleteFolder(dirInfo.FullName)
@@ -398,12 +398,12 @@ Partial Public Class frmMain
                                 DeleteFile()
                             End If
                         Else
-                            AddAction("Overwriting unsuccessful. Skipping deletion.", 1, fileName)
+                            AddAction("Overwriting unsuccessful. Skipping deletion.", ActionType.Error, fileName)
                         End If
                     End If
                 Else
                     If chkSecurityDelete.Checked Then
-                        AddAction("Encryption unsuccessful. Skipping deletion.", 1, fileName)
+                        AddAction("Encryption unsuccessful. Skipping deletion.", ActionType.Error, fileName)
                     End If
                 End If
             End If

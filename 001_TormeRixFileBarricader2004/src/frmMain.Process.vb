@@ -56,40 +56,40 @@ Partial Public Class frmMain
 
                 openedProcess.Dispose()
               Else
-                AddAction("FileBarricader 2004 can not maintain the hook on the process it created.", 1, fileName)
+                AddAction("FileBarricader 2004 can not maintain the hook on the process it created.", ActionType.Error, fileName)
                 UpdateStatus("Continuing deletion...")
               End If
             Catch ex As Exception
-              AddAction("An error has occurred! " & ex.Message, 1, fileName)
+              AddAction("An error has occurred! " & ex.Message, ActionType.Error, fileName)
               UpdateStatus("Continuing deletion...")
             End Try
 
             Dim File As FileInfo = New FileInfo(fileName)
             pgbFile.Value = 0
-            If File.Length > 2147483647 Then pgbFile.Maximum = CType((File.Length / 1024), Int32) Else pgbFile.Maximum = CType(File.Length, Int32)
+            If File.Length > Integer.MaxValue Then pgbFile.Maximum = File.Length / 1024 Else pgbFile.Maximum = File.Length
             pgbFiles.Value = 0
-            If File.Length > 2147483647 Then pgbFiles.Maximum = CType((File.Length / 1024), Int32) Else pgbFiles.Maximum = CType(File.Length, Int32)
+            If File.Length > Integer.MaxValue Then pgbFiles.Maximum = File.Length / 1024 Else pgbFiles.Maximum = File.Length
             allBytesWritten = 0
-            allFilesLength = CType(File.Length, Int64)
+            allFilesLength = File.Length
             Me.Show()
             Me.Activate()
 
             If rbnSecurity1Pass.Checked = True Then
               OverwriteFile()
             ElseIf rbnSecurity2Pass.Checked = True Then
-              allFilesLength = CType((allFilesLength * 2), Int64)
-              If allFilesLength > 2147483647 Then pgbFiles.Maximum = CType((allFilesLength / 1024), Int32) Else pgbFiles.Maximum = CType(allFilesLength, Int32)
+              allFilesLength = allFilesLength * 2
+              If allFilesLength > Integer.MaxValue Then pgbFiles.Maximum = allFilesLength / 1024 Else pgbFiles.Maximum = allFilesLength
               OverwriteFile()
               OverwriteFile()
             ElseIf rbnSecurity3Pass.Checked = True Then
-              allFilesLength = CType((allFilesLength * 3), Int64)
-              If allFilesLength > 2147483647 Then pgbFiles.Maximum = CType((allFilesLength / 1024), Int32) Else pgbFiles.Maximum = CType(allFilesLength, Int32)
+              allFilesLength = allFilesLength * 3
+              If allFilesLength > Integer.MaxValue Then pgbFiles.Maximum = allFilesLength / 1024 Else pgbFiles.Maximum = allFilesLength
               OverwriteFile()
               OverwriteFile()
               OverwriteFile()
             End If
 
-            If success = True Then DeleteFile() Else AddAction("Overwriting unsuccessful. Skipping deletion.", 1, fileName)
+            If success = True Then DeleteFile() Else AddAction("Overwriting unsuccessful. Skipping deletion.", ActionType.Error, fileName)
             Application.DoEvents()
             Return
           Else
@@ -119,15 +119,15 @@ Partial Public Class frmMain
                 If success = True Then
                   If cancel = False Then DeleteFile()
                 Else
-                  AddAction("Overwriting unsuccessful. Skipping deletion.", 1, fileName)
+                  AddAction("Overwriting unsuccessful. Skipping deletion.", ActionType.Error, fileName)
                 End If
               End If
             Else
-              If chkSecurityDelete.Checked = True Then AddAction("Decryption unsuccessful. Skipping deletion.", 1, fileName)
+              If chkSecurityDelete.Checked = True Then AddAction("Decryption unsuccessful. Skipping deletion.", ActionType.Error, fileName)
             End If
           End If
         Else
-          AddAction("Incorrect password supplied!", 1, fileName)
+          AddAction("Incorrect password supplied!", ActionType.Error, fileName)
           Application.DoEvents()
           Return
         End If
@@ -177,7 +177,7 @@ Partial Public Class frmMain
         If success = True Or chkDeleteOverwrite.Checked = False Then
           If cancel = False Then DeleteFile()
         Else
-          AddAction("Overwriting unsuccessful. Skipping deletion.", 1, fileName)
+          AddAction("Overwriting unsuccessful. Skipping deletion.", ActionType.Error, fileName)
         End If
       End If
       Application.DoEvents()
@@ -203,18 +203,18 @@ Partial Public Class frmMain
           Case "encrypt"
             If chkSecurityDelete.Checked = True Then
               If rbnSecurity1Pass.Checked = True Then
-                allFilesLength = CType((allFilesLength * 2), Int64)
+                allFilesLength = allFilesLength * 2
               ElseIf rbnSecurity2Pass.Checked = True Then
-                allFilesLength = CType((allFilesLength * 3), Int64)
+                allFilesLength = allFilesLength * 3
               ElseIf rbnSecurity3Pass.Checked = True Then
-                allFilesLength = CType((allFilesLength * 4), Int64)
+                allFilesLength = allFilesLength * 4
               End If
             End If
-            If allFilesLength > 2147483647 Then pgbFiles.Maximum = CType((allFilesLength / 1024), Int32) Else pgbFiles.Maximum = CType(allFilesLength, Int32)
+            If allFilesLength > Integer.MaxValue Then pgbFiles.Maximum = allFilesLength / 1024 Else pgbFiles.Maximum = allFilesLength
 
             SetBanner(currentStep, "Encrypting. Please wait...")
             processStartTime = Now
-            AddAction("Process started:", 0, "")
+            AddAction("Process started:", ActionType.Info, "")
             UpdateStatus(processStartTime.ToShortTimeString & " " & processStartTime.ToShortDateString)
             password = HashSHA512ToByteArray(txtPassword.Text)
             For id As Int32 = 0 To tvwFiles.Nodes.Count - 1
@@ -222,26 +222,26 @@ Partial Public Class frmMain
               If cancel = True Then Exit For
             Next id
             processEndTime = Now
-            AddAction("Process completed:", 0, "")
+            AddAction("Process completed:", ActionType.Info, "")
             UpdateStatus(processEndTime.ToShortTimeString & " " & processEndTime.ToShortDateString)
-            AddAction("Process duration:", 0, "")
+            AddAction("Process duration:", ActionType.Info, "")
             UpdateStatus(processEndTime.Subtract(processStartTime).ToString)
             SetBanner(currentStep, "Encrypting completed.")
           Case "decrypt"
             If chkSecurityDelete.Checked = True Then
               If rbnSecurity1Pass.Checked = True Then
-                If tempDecrypt = False Then allFilesLength = CType((allFilesLength * 2), Int64)
+                If tempDecrypt = False Then allFilesLength = allFilesLength * 2
               ElseIf rbnSecurity2Pass.Checked = True Then
-                If tempDecrypt = False Then allFilesLength = CType((allFilesLength * 3), Int64)
+                If tempDecrypt = False Then allFilesLength = allFilesLength * 3
               ElseIf rbnSecurity3Pass.Checked = True Then
-                If tempDecrypt = False Then allFilesLength = CType((allFilesLength * 4), Int64)
+                If tempDecrypt = False Then allFilesLength = allFilesLength * 4
               End If
             End If
-            If allFilesLength > 2147483647 Then pgbFiles.Maximum = CType((allFilesLength / 1024), Int32) Else pgbFiles.Maximum = CType(allFilesLength, Int32)
+            If allFilesLength > Integer.MaxValue Then pgbFiles.Maximum = allFilesLength / 1024 Else pgbFiles.Maximum = allFilesLength
 
             SetBanner(currentStep, "Decrypting. Please wait...")
             processStartTime = Now
-            AddAction("Process started:", 0, "")
+            AddAction("Process started:", ActionType.Info, "")
             UpdateStatus(processStartTime.ToShortTimeString & " " & processStartTime.ToShortDateString)
             password = HashSHA512ToByteArray(txtPassword.Text)
             For id As Int32 = 0 To tvwFiles.Nodes.Count - 1
@@ -249,26 +249,26 @@ Partial Public Class frmMain
               If cancel = True Then Exit For
             Next id
             processEndTime = Now
-            AddAction("Process completed:", 0, "")
+            AddAction("Process completed:", ActionType.Info, "")
             UpdateStatus(processEndTime.ToShortTimeString & " " & processEndTime.ToShortDateString)
-            AddAction("Process duration:", 0, "")
+            AddAction("Process duration:", ActionType.Info, "")
             UpdateStatus(processEndTime.Subtract(processStartTime).ToString)
             SetBanner(currentStep, "Decrypting completed.")
           Case "delete"
             If chkDeleteOverwrite.Checked = True Then
               If rbnDelete1Pass.Checked = True Then
-                allFilesLength = CType((allFilesLength * 1), Int64)
+                allFilesLength = allFilesLength * 1
               ElseIf rbnDelete2Pass.Checked = True Then
-                allFilesLength = CType((allFilesLength * 2), Int64)
+                allFilesLength = allFilesLength * 2
               ElseIf rbnDelete3Pass.Checked = True Then
-                allFilesLength = CType((allFilesLength * 3), Int64)
+                allFilesLength = allFilesLength * 3
               End If
             End If
-            If allFilesLength > 2147483647 Then pgbFiles.Maximum = CType((allFilesLength / 1024), Int32) Else pgbFiles.Maximum = CType(allFilesLength, Int32)
+            If allFilesLength > Integer.MaxValue Then pgbFiles.Maximum = allFilesLength / 1024 Else pgbFiles.Maximum = allFilesLength
 
             SetBanner(currentStep, "Deleting. Please wait...")
             processStartTime = Now
-            AddAction("Process started:", 0, "")
+            AddAction("Process started:", ActionType.Info, "")
             UpdateStatus(processStartTime.ToShortTimeString & " " & processStartTime.ToShortDateString)
             For id As Int32 = 0 To tvwFiles.Nodes.Count - 1
               DeleteFiles(tvwFiles.Nodes(id))
@@ -276,9 +276,9 @@ Partial Public Class frmMain
               If cancel = True Then Exit For
             Next id
             processEndTime = Now
-            AddAction("Process completed:", 0, "")
+            AddAction("Process completed:", ActionType.Info, "")
             UpdateStatus(processEndTime.ToShortTimeString & " " & processEndTime.ToShortDateString)
-            AddAction("Process duration:", 0, "")
+            AddAction("Process duration:", ActionType.Info, "")
             UpdateStatus(processEndTime.Subtract(processStartTime).ToString)
             SetBanner(currentStep, "Deleting completed.")
         End Select
@@ -286,19 +286,19 @@ Partial Public Class frmMain
         btnProgressFinish.Enabled = True
         btnProgressFinish.Focus()
         btnProgressCancel.Enabled = False
-        If chkShutdown.Checked = True Then ExitWin(17)
+        If chkShutdown.Checked = True Then ExitWin(EWX_SHUTDOWN Or EWX_FORCEIFHUNG)
       Case "Close" : Me.Close()
     End Select
   End Sub
 #End Region
 
 #Region " Status Update "
-  Private Sub AddAction(ByVal action As String, ByVal icon As Int32, ByVal file As String)
+  Private Sub AddAction(ByVal action As String, ByVal icon As ActionType, ByVal file As String)
     statusItem = lvwStatus.Items.Add(action)
     Select Case icon
-      Case 0 : statusItem.ImageIndex = GetAssociatedFileIconIndex(Application.StartupPath & "\Info.ico", False) : statusItem.ForeColor = System.Drawing.Color.Blue
-      Case 1 : statusItem.ImageIndex = GetAssociatedFileIconIndex(Application.StartupPath & "\Error.ico", False) : statusItem.ForeColor = System.Drawing.Color.Red
-      Case 2 : statusItem.ImageIndex = GetAssociatedFileIconIndex(Application.StartupPath & "\Warning.ico", False) : statusItem.ForeColor = System.Drawing.Color.Purple
+      Case ActionType.Info : statusItem.ImageIndex = GetAssociatedFileIconIndex(Application.StartupPath & "\Info.ico", False) : statusItem.ForeColor = System.Drawing.Color.Blue
+      Case ActionType.Error : statusItem.ImageIndex = GetAssociatedFileIconIndex(Application.StartupPath & "\Error.ico", False) : statusItem.ForeColor = System.Drawing.Color.Red
+      Case ActionType.Warning : statusItem.ImageIndex = GetAssociatedFileIconIndex(Application.StartupPath & "\Warning.ico", False) : statusItem.ForeColor = System.Drawing.Color.Purple
     End Select
     statusSubItem = statusItem.SubItems.Add("")
     statusItem.SubItems.Add(file)
@@ -306,12 +306,12 @@ Partial Public Class frmMain
     Application.DoEvents()
   End Sub
 
-  Private Sub UpdateAction(ByVal action As String, ByVal icon As Int32)
+  Private Sub UpdateAction(ByVal action As String, ByVal icon As ActionType)
     statusItem.Text = action
     Select Case icon
-      Case 0 : statusItem.ImageIndex = GetAssociatedFileIconIndex(Application.StartupPath & "\Info.ico", False) : statusItem.ForeColor = System.Drawing.Color.Blue
-      Case 1 : statusItem.ImageIndex = GetAssociatedFileIconIndex(Application.StartupPath & "\Error.ico", False) : statusItem.ForeColor = System.Drawing.Color.Red
-      Case 2 : statusItem.ImageIndex = GetAssociatedFileIconIndex(Application.StartupPath & "\Warning.ico", False) : statusItem.ForeColor = System.Drawing.Color.Purple
+      Case ActionType.Info : statusItem.ImageIndex = GetAssociatedFileIconIndex(Application.StartupPath & "\Info.ico", False) : statusItem.ForeColor = System.Drawing.Color.Blue
+      Case ActionType.Error : statusItem.ImageIndex = GetAssociatedFileIconIndex(Application.StartupPath & "\Error.ico", False) : statusItem.ForeColor = System.Drawing.Color.Red
+      Case ActionType.Warning : statusItem.ImageIndex = GetAssociatedFileIconIndex(Application.StartupPath & "\Warning.ico", False) : statusItem.ForeColor = System.Drawing.Color.Purple
     End Select
     Application.DoEvents()
   End Sub

@@ -270,7 +270,7 @@ Friend Module modAPI
 
         Dim hndProc As IntPtr = modAPI.GetCurrentProcess
         Dim hndTok As IntPtr = IntPtr.Zero
-        Dim tmp As Boolean = modAPI.OpenProcessToken(hndProc.ToInt32, 40, hndTok)
+        Dim tmp As Boolean = modAPI.OpenProcessToken(hndProc.ToInt32, modAPI.TOKEN_ADJUST_PRIVILEGES Or modAPI.TOKEN_QUERY, hndTok)
         Dim tokp As modAPI.TokPriv1Luid
 
         tokp.Count = 1

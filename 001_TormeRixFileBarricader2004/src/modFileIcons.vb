@@ -216,18 +216,18 @@ Friend Module modFileIcons
 
         Try
             If LargeIcon Then
-                ' With SYSICONINDEX (&H4000) and ICON (&H100), SHGetFileInfo returns the
+                ' With SYSICONINDEX and ICON, SHGetFileInfo returns the
                 ' system image list handle instead of a success flag. The path is only the
                 ' system drive root, for example "C:\" from "C:\Windows\System32".
                 hImgList(0) = SHGetFileInfo( _
                     Path.GetPathRoot(Environment.GetFolderPath(Environment.SpecialFolder. _
-                    System)), 0, fi, Marshal.SizeOf(fi), &H4000 Or &H100)
+                    System)), 0, fi, Marshal.SizeOf(fi), SHGFI.SYSICONINDEX Or SHGFI.ICON)
                 ' wParam 0 sets the normal (large icon) list; 1 sets the small icon list.
                 SendMessage(ListViewHandle, LVM_SETIMAGELIST, &H0, hImgList(0))
             Else
                 hImgList(1) = SHGetFileInfo( _
                     Path.GetPathRoot(Environment.GetFolderPath(Environment.SpecialFolder. _
-                    System)), 0, fi, Marshal.SizeOf(fi), &H4000 Or &H100 Or &H1)
+                    System)), 0, fi, Marshal.SizeOf(fi), SHGFI.SYSICONINDEX Or SHGFI.ICON Or SHGFI.SMALLICON)
                 SendMessage(ListViewHandle, LVM_SETIMAGELIST, &H1, hImgList(1))
             End If
             ' ICON makes the shell create an icon handle beside the image list; only the list
@@ -259,14 +259,14 @@ Friend Module modFileIcons
             If LargeIcon Then
                 hImgList(0) = SHGetFileInfo( _
                     Path.GetPathRoot(Environment.GetFolderPath(Environment.SpecialFolder. _
-                    System)), 0, fi, Marshal.SizeOf(fi), &H4000 Or &H100)
+                    System)), 0, fi, Marshal.SizeOf(fi), SHGFI.SYSICONINDEX Or SHGFI.ICON)
                 SendMessage(TreeViewHandle, TVM_SETIMAGELIST, &H0, hImgList(0))
             Else
                 hImgList(0) = SHGetFileInfo( _
                     Path.GetPathRoot(Environment.GetFolderPath(Environment.SpecialFolder. _
-                    System)), 0, fi, Marshal.SizeOf(fi), &H4000 Or &H100 Or &H1)
+                    System)), 0, fi, Marshal.SizeOf(fi), SHGFI.SYSICONINDEX Or SHGFI.ICON Or SHGFI.SMALLICON)
                 ' A tree view has one normal image list, so wParam stays 0 and only the
-                ' SMALLICON flag (&H1) changes the icon size.
+                ' SMALLICON flag changes the icon size.
                 SendMessage(TreeViewHandle, TVM_SETIMAGELIST, &H0, hImgList(0))
             End If
             DestroyIcon(fi.hIcon)
