@@ -19,9 +19,9 @@ Partial Public Class frmMain
         ElseIf File.Exists(fileName.Substring(0, fileName.Length - 4)) And Not overwriteAll And Not tempDecrypt Then
             Dim overwriteDialog As New frmDialog("The file '" & theShortFileName.Substring(0, theShortFileName.Length - 4) & "' already exists. Do you want to overwrite it?", "Overwrite")
             overwriteDialog.ShowDialog()
-            Dim theResult As frmDialog.TheDialogResult = overwriteDialog.Result
+            Dim reply As frmDialog.TheDialogResult = overwriteDialog.Result
             overwriteDialog.Dispose()
-            Select Case theResult
+            Select Case reply
                 Case frmDialog.TheDialogResult.All
                     overwriteAll = True
                 Case frmDialog.TheDialogResult.Yes

@@ -37,12 +37,12 @@ Partial Public Class frmMain
         ElseIf IO.File.Exists(fileName.Substring(0, fileName.Length - 4)) AndAlso Not overwriteAll AndAlso Not tempDecrypt Then
 
             ' Prompt user what to do
-            Dim input As New frmDialog("The file '" & name.Substring(0, name.Length - 4) & "' already exists. Do you want to overwrite it?", "Overwrite")
-            input.ShowDialog()
-            Dim x As frmDialog.TheDialogResult = input.Result
-            input.Dispose()
+            Dim overwriteDialog As New frmDialog("The file '" & name.Substring(0, name.Length - 4) & "' already exists. Do you want to overwrite it?", "Overwrite")
+            overwriteDialog.ShowDialog()
+            Dim reply As frmDialog.TheDialogResult = overwriteDialog.Result
+            overwriteDialog.Dispose()
 
-            Select Case x
+            Select Case reply
                 Case frmDialog.TheDialogResult.All
                     ' Set flag
                     overwriteAll = True

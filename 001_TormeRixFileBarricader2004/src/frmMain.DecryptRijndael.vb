@@ -44,15 +44,15 @@ Partial Public Class frmMain
         If File.Exists(fileName.Substring(0, fileName.Length - 4)) AndAlso (Not overwriteAll) AndAlso (Not tempDecrypt) Then
 
             ' Show dialog
-            Dim dialog As New frmDialog("The file '" & shortName.Substring(0, shortName.Length - 4) & "' already exists. Do you want to overwrite it?", "Overwrite")
-            dialog.ShowDialog()
-            ' The result is read before Dispose, because the dialog is not used after it is
+            Dim overwriteDialog As New frmDialog("The file '" & shortName.Substring(0, shortName.Length - 4) & "' already exists. Do you want to overwrite it?", "Overwrite")
+            overwriteDialog.ShowDialog()
+            ' The reply is read before Dispose, because the dialog is not used after it is
             ' disposed.
-            Dim result As frmDialog.TheDialogResult = dialog.Result
-            dialog.Dispose()
+            Dim reply As frmDialog.TheDialogResult = overwriteDialog.Result
+            overwriteDialog.Dispose()
 
-            ' Check result
-            Select Case result
+            ' Check reply
+            Select Case reply
                 ' "All" and "None" are remembered, so later files in the batch skip this dialog.
                 ' For None, the first existence check rejects them.
                 Case frmDialog.TheDialogResult.All

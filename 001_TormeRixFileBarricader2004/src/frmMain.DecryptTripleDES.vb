@@ -9,36 +9,36 @@ Partial Public Class frmMain
 
         fileStartTime = Now
         tdes = New System.Security.Cryptography.TripleDESCryptoServiceProvider
-        Dim newFileName As IO.FileInfo = New IO.FileInfo(fileName)
-        Dim newShortFileName As String = newFileName.Name
-        newFileName = Nothing
+        Dim fi As IO.FileInfo = New IO.FileInfo(fileName)
+        Dim shortName As String = fi.Name
+        fi = Nothing
 
-        AddAction("Decrypting " & newShortFileName & " with TripleDES:", ActionType.Info, fileName)
+        AddAction("Decrypting " & shortName & " with TripleDES:", ActionType.Info, fileName)
         If File.Exists(fileName.Substring(0, fileName.Length - 4)) AndAlso overwriteNone = True Then
-            UpdateAction("Decrypting " & newShortFileName & " with TripleDES:", ActionType.Error)
+            UpdateAction("Decrypting " & shortName & " with TripleDES:", ActionType.Error)
             fileEndTime = Now
             UpdateStatus("Overwriting not allowed! " & fileEndTime.Subtract(fileStartTime).ToString)
             Exit Sub
         End If
 
         If File.Exists(fileName.Substring(0, fileName.Length - 4)) AndAlso overwriteAll = False AndAlso tempDecrypt = False Then
-            Dim myDialog As New frmDialog("The file '" & newShortFileName.Substring(0, newShortFileName.Length - 4) & "' already exists. Do you want to overwrite it?", "Overwrite")
-            myDialog.ShowDialog()
-            Dim myResult As frmDialog.TheDialogResult = myDialog.Result
-            myDialog.Dispose()
-            Select Case myResult
+            Dim overwriteDialog As New frmDialog("The file '" & shortName.Substring(0, shortName.Length - 4) & "' already exists. Do you want to overwrite it?", "Overwrite")
+            overwriteDialog.ShowDialog()
+            Dim reply As frmDialog.TheDialogResult = overwriteDialog.Result
+            overwriteDialog.Dispose()
+            Select Case reply
                 Case frmDialog.TheDialogResult.All
                     overwriteAll = True
                 Case frmDialog.TheDialogResult.Yes
 
                 Case frmDialog.TheDialogResult.No
-                    UpdateAction("Decrypting " & newShortFileName & " with TripleDES:", ActionType.Error)
+                    UpdateAction("Decrypting " & shortName & " with TripleDES:", ActionType.Error)
                     fileEndTime = Now
                     UpdateStatus("Overwriting not allowed! " & fileEndTime.Subtract(fileStartTime).ToString)
                     Exit Sub
                 Case frmDialog.TheDialogResult.None
                     overwriteNone = True
-                    UpdateAction("Decrypting " & newShortFileName & " with TripleDES:", ActionType.Error)
+                    UpdateAction("Decrypting " & shortName & " with TripleDES:", ActionType.Error)
                     fileEndTime = Now
                     UpdateStatus("Overwriting not allowed! " & fileEndTime.Subtract(fileStartTime).ToString)
                     Exit Sub
@@ -52,7 +52,7 @@ Partial Public Class frmMain
         Try
             inStream = New System.IO.FileStream(fileName, FileMode.Open, FileAccess.Read)
         Catch ex As Exception
-            UpdateAction("Decrypting " & newShortFileName & " with TripleDES:", ActionType.Error)
+            UpdateAction("Decrypting " & shortName & " with TripleDES:", ActionType.Error)
             fileEndTime = Now
             UpdateStatus("Unable to open file for reading! " & ex.Message & " - " & fileEndTime.Subtract(fileStartTime).ToString)
             Exit Sub
@@ -65,13 +65,13 @@ Partial Public Class frmMain
 
         Try
             If tempDecrypt = True Then
-                outStream = New System.IO.FileStream(System.IO.Path.GetTempPath & newShortFileName.Substring(0, newShortFileName.Length - 4), FileMode.OpenOrCreate, FileAccess.Write)
+                outStream = New System.IO.FileStream(System.IO.Path.GetTempPath & shortName.Substring(0, shortName.Length - 4), FileMode.OpenOrCreate, FileAccess.Write)
             Else
                 outStream = New System.IO.FileStream(fileName.Substring(0, fileName.Length - 4), FileMode.OpenOrCreate, FileAccess.Write)
             End If
         Catch ex As Exception
             inStream.Close()
-            UpdateAction("Decrypting " & newShortFileName & " with TripleDES:", ActionType.Error)
+            UpdateAction("Decrypting " & shortName & " with TripleDES:", ActionType.Error)
             fileEndTime = Now
             UpdateStatus("Unable to create output file! " & ex.Message & " - " & fileEndTime.Subtract(fileStartTime).ToString)
             Exit Sub
@@ -82,7 +82,7 @@ Partial Public Class frmMain
         Try
             encStream = New System.Security.Cryptography.CryptoStream(outStream, tdes.CreateDecryptor(), CryptoStreamMode.Write)
         Catch ex As Exception
-            UpdateAction("Decrypting " & newShortFileName & " with TripleDES:", ActionType.Error)
+            UpdateAction("Decrypting " & shortName & " with TripleDES:", ActionType.Error)
             fileEndTime = Now
             UpdateStatus("Unable to create decryption stream! " & ex.Message & " - " & fileEndTime.Subtract(fileStartTime).ToString)
             Exit Sub
@@ -102,7 +102,7 @@ Partial Public Class frmMain
                 packageSize = inStream.Read(storage, 0, storage.Length)
                 encStream.Write(storage, 0, packageSize)
             Catch ex As Exception
-                AbortFile(tdes, "Decrypting " & newShortFileName & " with TripleDES:", ex)
+                AbortFile(tdes, "Decrypting " & shortName & " with TripleDES:", ex)
                 Exit Sub
             End Try
             totalBytesWritten = totalBytesWritten + packageSize
@@ -126,13 +126,13 @@ Partial Public Class frmMain
             End If
             timeLeft = TimeSpan.FromSeconds(Math.Round(((totalFileLength - totalBytesWritten) / 1024) / kiloBytesPerSecond))
             If totalFileLength <= 1024 Then
-                lblFileProgress.Text = "Decrypting " & newShortFileName & ". " & totalBytesWritten & " of " & totalFileLength & " bytes done (" & ((totalBytesWritten / totalFileLength) * 100).ToString("##0.00") & " %) @ " & kiloBytesPerSecond.ToString("#,##0.00") & " KB/s - Time left: " & timeLeft.ToString.Substring(0, 8) & "."
+                lblFileProgress.Text = "Decrypting " & shortName & ". " & totalBytesWritten & " of " & totalFileLength & " bytes done (" & ((totalBytesWritten / totalFileLength) * 100).ToString("##0.00") & " %) @ " & kiloBytesPerSecond.ToString("#,##0.00") & " KB/s - Time left: " & timeLeft.ToString.Substring(0, 8) & "."
             ElseIf totalFileLength / 1024 <= 1024 Then
-                lblFileProgress.Text = "Decrypting " & newShortFileName & ". " & (totalBytesWritten / 1024).ToString("#,##0.00") & " of " & (totalFileLength / 1024).ToString("#,##0.00") & " KB done (" & ((totalBytesWritten / totalFileLength) * 100).ToString("##0.00") & " %) @ " & kiloBytesPerSecond.ToString("#,##0.00") & " KB/s - Time left: " & timeLeft.ToString.Substring(0, 8) & "."
+                lblFileProgress.Text = "Decrypting " & shortName & ". " & (totalBytesWritten / 1024).ToString("#,##0.00") & " of " & (totalFileLength / 1024).ToString("#,##0.00") & " KB done (" & ((totalBytesWritten / totalFileLength) * 100).ToString("##0.00") & " %) @ " & kiloBytesPerSecond.ToString("#,##0.00") & " KB/s - Time left: " & timeLeft.ToString.Substring(0, 8) & "."
             ElseIf totalFileLength / 1024 / 1024 <= 1024 Then
-                lblFileProgress.Text = "Decrypting " & newShortFileName & ". " & (totalBytesWritten / 1024 / 1024).ToString("#,##0.00") & " of " & (totalFileLength / 1024 / 1024).ToString("#,##0.00") & " MB done (" & ((totalBytesWritten / totalFileLength) * 100).ToString("##0.00") & " %) @ " & kiloBytesPerSecond.ToString("#,##0.00") & " KB/s - Time left: " & timeLeft.ToString.Substring(0, 8) & "."
+                lblFileProgress.Text = "Decrypting " & shortName & ". " & (totalBytesWritten / 1024 / 1024).ToString("#,##0.00") & " of " & (totalFileLength / 1024 / 1024).ToString("#,##0.00") & " MB done (" & ((totalBytesWritten / totalFileLength) * 100).ToString("##0.00") & " %) @ " & kiloBytesPerSecond.ToString("#,##0.00") & " KB/s - Time left: " & timeLeft.ToString.Substring(0, 8) & "."
             ElseIf totalFileLength / 1024 / 1024 / 1024 <= 1024 Then
-                lblFileProgress.Text = "Decrypting " & newShortFileName & ". " & (totalBytesWritten / 1024 / 1024 / 1024).ToString("#,##0.00") & " of " & (totalFileLength / 1024 / 1024 / 1024).ToString("#,##0.00") & " GB done (" & ((totalBytesWritten / totalFileLength) * 100).ToString("##0.00") & " %) @ " & kiloBytesPerSecond.ToString("#,##0.00") & " KB/s - Time left: " & timeLeft.ToString.Substring(0, 8) & "."
+                lblFileProgress.Text = "Decrypting " & shortName & ". " & (totalBytesWritten / 1024 / 1024 / 1024).ToString("#,##0.00") & " of " & (totalFileLength / 1024 / 1024 / 1024).ToString("#,##0.00") & " GB done (" & ((totalBytesWritten / totalFileLength) * 100).ToString("##0.00") & " %) @ " & kiloBytesPerSecond.ToString("#,##0.00") & " KB/s - Time left: " & timeLeft.ToString.Substring(0, 8) & "."
             End If
 
             kiloBytesPerSecond = Math.Round(allBytesWritten / 1024 / fileEndTime.Subtract(processStartTime).TotalSeconds, 2)
@@ -159,12 +159,12 @@ Partial Public Class frmMain
                 inStream.Close()
                 tdes.Clear()
                 If tempDecrypt = True Then
-                    fileName = System.IO.Path.GetTempPath & newShortFileName.Substring(0, newShortFileName.Length - 4)
+                    fileName = System.IO.Path.GetTempPath & shortName.Substring(0, shortName.Length - 4)
                 Else
                     fileName = fileName.Substring(0, fileName.Length - 4)
                 End If
 
-                UpdateAction("Decrypting " & newShortFileName & " with TripleDES:", ActionType.Error)
+                UpdateAction("Decrypting " & shortName & " with TripleDES:", ActionType.Error)
                 fileEndTime = Now
                 UpdateStatus("Cancelled! " & fileEndTime.Subtract(fileStartTime).ToString)
                 OverwriteFile()
@@ -177,7 +177,7 @@ Partial Public Class frmMain
             encStream.FlushFinalBlock()
             encStream.Close()
         Catch ex As Exception
-            AbortFile(tdes, "Decrypting " & newShortFileName & " with TripleDES:", ex)
+            AbortFile(tdes, "Decrypting " & shortName & " with TripleDES:", ex)
             Exit Sub
         End Try
         outStream.Close()
@@ -186,7 +186,7 @@ Partial Public Class frmMain
         fileEndTime = Now
         UpdateStatus("Done! " & fileEndTime.Subtract(fileStartTime).ToString)
         If tempDecrypt = True Then
-            fileName = System.IO.Path.GetTempPath & newShortFileName.Substring(0, newShortFileName.Length - 4)
+            fileName = System.IO.Path.GetTempPath & shortName.Substring(0, shortName.Length - 4)
         End If
         success = True
     End Sub

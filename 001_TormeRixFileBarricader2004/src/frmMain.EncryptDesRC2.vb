@@ -38,11 +38,11 @@ Partial Public Class frmMain
         End If
 
         If File.Exists(fileName & ".fbx") AndAlso Not overwriteAll Then
-            Dim messageBox As New frmDialog("The file '" & fiName & ".fbx' already exists. Do you want to overwrite it?", "Overwrite")
-            messageBox.ShowDialog()
-            Dim mbResult As frmDialog.TheDialogResult = messageBox.Result
-            messageBox.Dispose()
-            Select Case mbResult
+            Dim overwriteDialog As New frmDialog("The file '" & fiName & ".fbx' already exists. Do you want to overwrite it?", "Overwrite")
+            overwriteDialog.ShowDialog()
+            Dim reply As frmDialog.TheDialogResult = overwriteDialog.Result
+            overwriteDialog.Dispose()
+            Select Case reply
                 Case frmDialog.TheDialogResult.All
                     overwriteAll = True
                 Case frmDialog.TheDialogResult.Yes
@@ -65,9 +65,9 @@ Partial Public Class frmMain
         provider.Key = key
 
         provider.GenerateIV() ' This needs to be done for each file!!! This generates a new IV for each file.
-        Dim algInfo As String = HashSHA512ToBase64String(txtPassword.Text)
-        algInfo = HashSHA512ToBase64String(algInfo & Convert.ToBase64String(provider.IV))
-        algInfo &= Convert.ToBase64String(provider.IV) & "            " & cryptUsed & strengthUsed
+        Dim header As String = HashSHA512ToBase64String(txtPassword.Text)
+        header = HashSHA512ToBase64String(header & Convert.ToBase64String(provider.IV))
+        header &= Convert.ToBase64String(provider.IV) & "            " & cryptUsed & strengthUsed
 
         Try
             inStream = New FileStream(fileName, FileMode.Open, FileAccess.Read)
@@ -80,26 +80,26 @@ Partial Public Class frmMain
         totalFileLength = inStream.Length
         Try
             outStream = New FileStream(fileName & ".fbx", FileMode.Create, FileAccess.Write)
-        Catch exa As Exception
+        Catch ex As Exception
             inStream.Close()
             UpdateAction("Encrypting " & fiName & " with " & algorithmName & ":", ActionType.Error)
             fileEndTime = Now
-            UpdateStatus("Unable to create output file! " & exa.Message & " - " & fileEndTime.Subtract(fileStartTime).ToString)
+            UpdateStatus("Unable to create output file! " & ex.Message & " - " & fileEndTime.Subtract(fileStartTime).ToString)
             Exit Sub
         End Try
-        totalBytesWritten = Encoding.ASCII.GetBytes(algInfo).Length
+        totalBytesWritten = Encoding.ASCII.GetBytes(header).Length
         totalFileLength += totalBytesWritten
         outStream.SetLength(0)
-        outStream.Write(Encoding.ASCII.GetBytes(algInfo), 0, Encoding.ASCII.GetBytes(algInfo).Length)
+        outStream.Write(Encoding.ASCII.GetBytes(header), 0, Encoding.ASCII.GetBytes(header).Length)
 
         Try
             encStream = New CryptoStream(outStream, provider.CreateEncryptor, CryptoStreamMode.Write)
-        Catch exb As Exception
+        Catch ex As Exception
             outStream.Close()
             inStream.Close()
             UpdateAction("Encrypting " & fiName & " with " & algorithmName & ":", ActionType.Error)
             fileEndTime = Now
-            UpdateStatus("Unable to create encryption stream! " & exb.Message & " - " & fileEndTime.Subtract(fileStartTime).ToString)
+            UpdateStatus("Unable to create encryption stream! " & ex.Message & " - " & fileEndTime.Subtract(fileStartTime).ToString)
             Exit Sub
         End Try
 

@@ -28,11 +28,11 @@ Partial Public Class frmMain
             Exit Sub
         End If
         If File.Exists(fileName & ".fbx") AndAlso (Not overwriteAll) Then
-            Dim currentShowDialog As New frmDialog("The file '" & strCurrentFileName & ".fbx' already exists. Do you want to overwrite it?", "Overwrite")
-            currentShowDialog.ShowDialog()
-            Dim currentReply As frmDialog.TheDialogResult = currentShowDialog.Result
-            currentShowDialog.Dispose()
-            Select Case currentReply
+            Dim overwriteDialog As New frmDialog("The file '" & strCurrentFileName & ".fbx' already exists. Do you want to overwrite it?", "Overwrite")
+            overwriteDialog.ShowDialog()
+            Dim reply As frmDialog.TheDialogResult = overwriteDialog.Result
+            overwriteDialog.Dispose()
+            Select Case reply
                 Case frmDialog.TheDialogResult.Yes
                 Case frmDialog.TheDialogResult.All
                     overwriteAll = True
@@ -54,17 +54,17 @@ Partial Public Class frmMain
         rijndael.Key = key
         rijndael.GenerateIV()
 
-        Dim hash As String = HashSHA512ToBase64String(txtPassword.Text)
-        hash = HashSHA512ToBase64String(hash & Convert.ToBase64String(rijndael.IV))
-        hash = hash & Convert.ToBase64String(rijndael.IV)
-        hash = hash & cryptUsed & strengthUsed
+        Dim header As String = HashSHA512ToBase64String(txtPassword.Text)
+        header = HashSHA512ToBase64String(header & Convert.ToBase64String(rijndael.IV))
+        header = header & Convert.ToBase64String(rijndael.IV)
+        header = header & cryptUsed & strengthUsed
 
         Try
             inStream = New FileStream(fileName, FileMode.Open, FileAccess.Read)
-        Catch generatedExceptionName As Exception
+        Catch ex As Exception
             Me.UpdateAction("Encrypting " & strCurrentFileName & " with Rijndael (AES):", ActionType.Error)
             fileEndTime = Now()
-            Me.UpdateStatus("Unable to open file for reading! " & generatedExceptionName.Message & " - " & fileEndTime.Subtract(fileStartTime).ToString)
+            Me.UpdateStatus("Unable to open file for reading! " & ex.Message & " - " & fileEndTime.Subtract(fileStartTime).ToString)
             Exit Sub
         End Try
 
@@ -72,26 +72,26 @@ Partial Public Class frmMain
 
         Try
             outStream = New FileStream(fileName & ".fbx", FileMode.OpenOrCreate, FileAccess.Write)
-        Catch generatedExceptionName As Exception
+        Catch ex As Exception
             inStream.Close()
             Me.UpdateAction("Encrypting " & strCurrentFileName & " with Rijndael (AES):", ActionType.Error)
             fileEndTime = Now()
-            Me.UpdateStatus("Unable to create output file! " & generatedExceptionName.Message & " - " & fileEndTime.Subtract(fileStartTime).ToString)
+            Me.UpdateStatus("Unable to create output file! " & ex.Message & " - " & fileEndTime.Subtract(fileStartTime).ToString)
             Exit Sub
         End Try
 
-        totalBytesWritten = (New System.Text.ASCIIEncoding).GetBytes(hash).Length
+        totalBytesWritten = Encoding.ASCII.GetBytes(header).Length
         totalFileLength = totalFileLength + totalBytesWritten
 
         outStream.SetLength(0)
-        outStream.Write((New System.Text.ASCIIEncoding).GetBytes(hash), 0, (New System.Text.ASCIIEncoding).GetBytes(hash).Length)
+        outStream.Write(Encoding.ASCII.GetBytes(header), 0, Encoding.ASCII.GetBytes(header).Length)
 
         Try
             encStream = New CryptoStream(outStream, rijndael.CreateEncryptor(), CryptoStreamMode.Write)
-        Catch generatedExceptionName As Exception
+        Catch ex As Exception
             Me.UpdateAction("Encrypting " & strCurrentFileName & " with Rijndael (AES):", ActionType.Error)
             fileEndTime = Now()
-            Me.UpdateStatus("Unable to create encryption stream! " & generatedExceptionName.Message & " - " & fileEndTime.Subtract(fileStartTime).ToString)
+            Me.UpdateStatus("Unable to create encryption stream! " & ex.Message & " - " & fileEndTime.Subtract(fileStartTime).ToString)
             Exit Sub
         End Try
 

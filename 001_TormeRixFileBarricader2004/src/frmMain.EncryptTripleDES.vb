@@ -21,11 +21,11 @@ Partial Public Class frmMain
             Exit Sub
         End If
         If File.Exists(fileName + ".fbx") AndAlso Not overwriteAll Then
-            Dim dialogForm As frmDialog = New frmDialog("The file '" + fileShortName + ".fbx' already exists. Do you want to overwrite it?", "Overwrite")
-            dialogForm.ShowDialog()
-            Dim dialogResult As frmDialog.TheDialogResult = dialogForm.Result
-            dialogForm.Dispose()
-            Select Case dialogResult
+            Dim overwriteDialog As frmDialog = New frmDialog("The file '" + fileShortName + ".fbx' already exists. Do you want to overwrite it?", "Overwrite")
+            overwriteDialog.ShowDialog()
+            Dim reply As frmDialog.TheDialogResult = overwriteDialog.Result
+            overwriteDialog.Dispose()
+            Select Case reply
                 Case frmDialog.TheDialogResult.All
                     overwriteAll = True
                 Case frmDialog.TheDialogResult.Yes
@@ -45,10 +45,10 @@ Partial Public Class frmMain
         Array.Copy(password, key, key.Length)
         tdes.Key = key
         tdes.GenerateIV()
-        Dim separator As String = HashSHA512ToBase64String(txtPassword.Text)
-        separator = HashSHA512ToBase64String(separator + Convert.ToBase64String(tdes.IV))
-        separator = separator + Convert.ToBase64String(tdes.IV) + "            "
-        separator = separator + cryptUsed + strengthUsed
+        Dim header As String = HashSHA512ToBase64String(txtPassword.Text)
+        header = HashSHA512ToBase64String(header + Convert.ToBase64String(tdes.IV))
+        header = header + Convert.ToBase64String(tdes.IV) + "            "
+        header = header + cryptUsed + strengthUsed
         Try
             inStream = New FileStream(fileName, FileMode.Open, FileAccess.Read)
         Catch ex As Exception
@@ -67,10 +67,10 @@ Partial Public Class frmMain
             UpdateStatus("Unable to create output file! " + ex.Message + " - " + fileEndTime.Subtract(fileStartTime).ToString())
             Exit Sub
         End Try
-        totalBytesWritten = Encoding.ASCII.GetBytes(separator).Length
+        totalBytesWritten = Encoding.ASCII.GetBytes(header).Length
         totalFileLength += totalBytesWritten
         outStream.SetLength(0)
-        outStream.Write(Encoding.ASCII.GetBytes(separator), 0, Encoding.ASCII.GetBytes(separator).Length)
+        outStream.Write(Encoding.ASCII.GetBytes(header), 0, Encoding.ASCII.GetBytes(header).Length)
         Try
             encStream = New CryptoStream(outStream, tdes.CreateEncryptor(), CryptoStreamMode.Write)
         Catch ex As Exception

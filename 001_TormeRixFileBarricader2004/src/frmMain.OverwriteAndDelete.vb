@@ -14,14 +14,14 @@ Partial Public Class frmMain
     Private Sub OverwriteFile()
         success = False
         fileStartTime = Now
-        Dim tempString As String
+        Dim shortName As String
         randomNumberGenerator = RandomNumberGenerator.Create()
         Dim fileHandle As IntPtr
         Dim fileInformation As FileInfo
         fileInformation = New FileInfo(fileName)
-        tempString = fileInformation.Name
+        shortName = fileInformation.Name
         fileInformation = Nothing
-        AddAction("Overwriting " & tempString & ":", ActionType.Info, fileName)
+        AddAction("Overwriting " & shortName & ":", ActionType.Info, fileName)
         fileHandle = CreateFile(fileName, FileAccessA.GENERIC_WRITE, FileSharing.ReadWrite, 0, CreationDisposition.OPEN_EXISTING, FlagsAndAttributes.FILE_FLAG_WRITE_THROUGH, 0)
         If fileHandle.ToInt32 < 1 Then
             UpdateAction("The file could not be opened for overwriting!", ActionType.Error)
@@ -30,7 +30,7 @@ Partial Public Class frmMain
         Try
             outStream = New FileStream(fileHandle, FileAccess.ReadWrite)
         Catch fileError As Exception
-            UpdateAction("Overwriting " & tempString & ":", ActionType.Error)
+            UpdateAction("Overwriting " & shortName & ":", ActionType.Error)
             fileEndTime = Now
             UpdateStatus("The file could not be opened for overwriting! " & fileError.Message & " - " & fileEndTime.Subtract(fileStartTime).ToString)
             Exit Sub
@@ -60,7 +60,7 @@ Partial Public Class frmMain
                 Catch
                 End Try
                 CloseHandle(fileHandle)
-                UpdateAction("Overwriting " & tempString & ":", ActionType.Error)
+                UpdateAction("Overwriting " & shortName & ":", ActionType.Error)
                 fileEndTime = Now
                 UpdateStatus("The file could not be overwritten! " & fileError.Message & " - " & fileEndTime.Subtract(fileStartTime).ToString)
                 Exit Sub
@@ -86,13 +86,13 @@ Partial Public Class frmMain
             End If
             timeLeft = TimeSpan.FromSeconds(Math.Round(((totalFileLength - totalBytesWritten) / 1024) / kiloBytesPerSecond))
             If totalFileLength <= 1024 Then
-                lblFileProgress.Text = "Overwriting " & tempString & ". " & totalBytesWritten & " of " & totalFileLength & " bytes done (" & (totalBytesWritten / totalFileLength * 100).ToString("##0.00") & " %) @ " & kiloBytesPerSecond.ToString("#,##0.00") & " KB/s - Time left: " & timeLeft.ToString.Substring(0, 8) & "."
+                lblFileProgress.Text = "Overwriting " & shortName & ". " & totalBytesWritten & " of " & totalFileLength & " bytes done (" & (totalBytesWritten / totalFileLength * 100).ToString("##0.00") & " %) @ " & kiloBytesPerSecond.ToString("#,##0.00") & " KB/s - Time left: " & timeLeft.ToString.Substring(0, 8) & "."
             ElseIf (totalFileLength / 1024) <= 1024 Then
-                lblFileProgress.Text = "Overwriting " & tempString & ". " & (totalBytesWritten / 1024).ToString("#,##0.00") & " of " & (totalFileLength / 1024).ToString("#,##0.00") & " KB done (" & (totalBytesWritten / totalFileLength * 100).ToString("##0.00") & " %) @ " & kiloBytesPerSecond.ToString("#,##0.00") & " KB/s - Time left: " & timeLeft.ToString.Substring(0, 8) & "."
+                lblFileProgress.Text = "Overwriting " & shortName & ". " & (totalBytesWritten / 1024).ToString("#,##0.00") & " of " & (totalFileLength / 1024).ToString("#,##0.00") & " KB done (" & (totalBytesWritten / totalFileLength * 100).ToString("##0.00") & " %) @ " & kiloBytesPerSecond.ToString("#,##0.00") & " KB/s - Time left: " & timeLeft.ToString.Substring(0, 8) & "."
             ElseIf (totalFileLength / 1024 / 1024) <= 1024 Then
-                lblFileProgress.Text = "Overwriting " & tempString & ". " & (totalBytesWritten / 1024 / 1024).ToString("#,##0.00") & " of " & (totalFileLength / 1024 / 1024).ToString("#,##0.00") & " MB done (" & (totalBytesWritten / totalFileLength * 100).ToString("##0.00") & " %) @ " & kiloBytesPerSecond.ToString("#,##0.00") & " KB/s - Time left: " & timeLeft.ToString.Substring(0, 8) & "."
+                lblFileProgress.Text = "Overwriting " & shortName & ". " & (totalBytesWritten / 1024 / 1024).ToString("#,##0.00") & " of " & (totalFileLength / 1024 / 1024).ToString("#,##0.00") & " MB done (" & (totalBytesWritten / totalFileLength * 100).ToString("##0.00") & " %) @ " & kiloBytesPerSecond.ToString("#,##0.00") & " KB/s - Time left: " & timeLeft.ToString.Substring(0, 8) & "."
             ElseIf (totalFileLength / 1024 / 1024 / 1024) <= 1024 Then
-                lblFileProgress.Text = "Overwriting " & tempString & ". " & (totalBytesWritten / 1024 / 1024 / 1024).ToString("#,##0.00") & " of " & (totalFileLength / 1024 / 1024 / 1024).ToString("#,##0.00") & " GB done (" & (totalBytesWritten / totalFileLength * 100).ToString("##0.00") & " %) @ " & kiloBytesPerSecond.ToString("#,##0.00") & " KB/s - Time left: " & timeLeft.ToString.Substring(0, 8) & "."
+                lblFileProgress.Text = "Overwriting " & shortName & ". " & (totalBytesWritten / 1024 / 1024 / 1024).ToString("#,##0.00") & " of " & (totalFileLength / 1024 / 1024 / 1024).ToString("#,##0.00") & " GB done (" & (totalBytesWritten / totalFileLength * 100).ToString("##0.00") & " %) @ " & kiloBytesPerSecond.ToString("#,##0.00") & " KB/s - Time left: " & timeLeft.ToString.Substring(0, 8) & "."
             End If
             If Not cancel Then
                 kiloBytesPerSecond = Math.Round((allBytesWritten / 1024) / fileEndTime.Subtract(processStartTime).TotalSeconds, 2)
@@ -113,7 +113,7 @@ Partial Public Class frmMain
             If cancel AndAlso Not tempDecrypt AndAlso action = "delete" Then
                 outStream.Close()
                 CloseHandle(fileHandle)
-                UpdateAction("Overwriting " & tempString & ":", ActionType.Info)
+                UpdateAction("Overwriting " & shortName & ":", ActionType.Info)
                 fileEndTime = Now
                 UpdateStatus("Cancelled! " & fileEndTime.Subtract(fileStartTime).ToString)
                 If storage.Length - 1 <> (Convert.ToInt32(cmbDeleteBufferSize.SelectedItem) * 1024) - 1 Then
@@ -136,14 +136,14 @@ Partial Public Class frmMain
     Private Sub DeleteFile()
         success = False
         Dim fileInformation As FileInfo
-        Dim tempString As String
-        Dim tempString2 As String
+        Dim shortName As String
+        Dim randomName As String
         Dim randomNumberGenerator As RandomNumberGenerator
         Dim storage() As Byte
         Dim i As Integer
         Dim maxNumber As Integer
         fileInformation = New FileInfo(fileName)
-        tempString = fileInformation.Name
+        shortName = fileInformation.Name
         randomNumberGenerator = randomNumberGenerator.Create
         ReDim storage(fileInformation.Name.Length - 1)
         AddAction("Deleting file " & fileInformation.Name & ":", ActionType.Info, fileName)
@@ -160,23 +160,23 @@ Partial Public Class frmMain
             'Randomize the filename before deleting it.
             '############################################################################################################################################
             randomNumberGenerator.GetNonZeroBytes(storage)
-            tempString2 = HashSHA512ToBase64String(Convert.ToBase64String(storage))
-            tempString2 = tempString2.Replace("/", "")
-            tempString2 = tempString2.Replace("\", "")
-            tempString2 = tempString2.Replace(":", "")
-            tempString2 = tempString2.Replace("*", "")
-            tempString2 = tempString2.Replace("?", "")
-            tempString2 = tempString2.Replace("""", "")
-            tempString2 = tempString2.Replace("<", "")
-            tempString2 = tempString2.Replace(">", "")
-            If tempString2.Length > fileInformation.Name.Length Then
-                tempString2 = tempString2.Substring(0, fileInformation.Name.Length)
+            randomName = HashSHA512ToBase64String(Convert.ToBase64String(storage))
+            randomName = randomName.Replace("/", "")
+            randomName = randomName.Replace("\", "")
+            randomName = randomName.Replace(":", "")
+            randomName = randomName.Replace("*", "")
+            randomName = randomName.Replace("?", "")
+            randomName = randomName.Replace("""", "")
+            randomName = randomName.Replace("<", "")
+            randomName = randomName.Replace(">", "")
+            If randomName.Length > fileInformation.Name.Length Then
+                randomName = randomName.Substring(0, fileInformation.Name.Length)
             End If
             Try
-                Rename(fileName, fileInformation.DirectoryName & "\" & tempString2)
-                fileName = fileInformation.DirectoryName & "\" & tempString2
+                Rename(fileName, fileInformation.DirectoryName & "\" & randomName)
+                fileName = fileInformation.DirectoryName & "\" & randomName
             Catch
-                UpdateAction("Unable to rename " & tempString & "!", ActionType.Warning)
+                UpdateAction("Unable to rename " & shortName & "!", ActionType.Warning)
             End Try
             fileInformation = Nothing
         Next i
@@ -185,7 +185,7 @@ Partial Public Class frmMain
             fileInformation.Delete()
             success = True
         Catch
-            UpdateAction("Unable to delete " & tempString & "! Please do so manually.", ActionType.Error)
+            UpdateAction("Unable to delete " & shortName & "! Please do so manually.", ActionType.Error)
         End Try
         fileInformation = Nothing
         randomNumberGenerator = Nothing
@@ -195,7 +195,7 @@ Partial Public Class frmMain
     Private Sub DeleteFolder(ByVal folderName As String)
         success = False
         Dim dirInformation As DirectoryInfo
-        Dim tempString2 As String
+        Dim randomName As String
         Dim randomNumberGenerator As RandomNumberGenerator
         Dim storage() As Byte
         Dim i As Integer
@@ -217,23 +217,23 @@ Partial Public Class frmMain
             'Randomize the folder name before deleting it.
             '############################################################################################################################################
             randomNumberGenerator.GetNonZeroBytes(storage)
-            tempString2 = HashSHA512ToBase64String(Convert.ToBase64String(storage))
-            tempString2 = tempString2.Replace("/", "")
-            tempString2 = tempString2.Replace("\", "")
-            tempString2 = tempString2.Replace(":", "")
-            tempString2 = tempString2.Replace("*", "")
-            tempString2 = tempString2.Replace("?", "")
-            tempString2 = tempString2.Replace("""", "")
-            tempString2 = tempString2.Replace("<", "")
-            tempString2 = tempString2.Replace(">", "")
-            If tempString2.Length > dirInformation.Name.Length Then
-                tempString2 = tempString2.Substring(0, dirInformation.Name.Length)
+            randomName = HashSHA512ToBase64String(Convert.ToBase64String(storage))
+            randomName = randomName.Replace("/", "")
+            randomName = randomName.Replace("\", "")
+            randomName = randomName.Replace(":", "")
+            randomName = randomName.Replace("*", "")
+            randomName = randomName.Replace("?", "")
+            randomName = randomName.Replace("""", "")
+            randomName = randomName.Replace("<", "")
+            randomName = randomName.Replace(">", "")
+            If randomName.Length > dirInformation.Name.Length Then
+                randomName = randomName.Substring(0, dirInformation.Name.Length)
             End If
             Try
-                Rename(folderName, dirInformation.Parent.FullName & "\" & tempString2)
-                folderName = dirInformation.Parent.FullName & "\" & tempString2
+                Rename(folderName, dirInformation.Parent.FullName & "\" & randomName)
+                folderName = dirInformation.Parent.FullName & "\" & randomName
             Catch fileError As Exception
-                UpdateAction("Unable to rename " & folderName & " to " & dirInformation.Parent.FullName & "\" & tempString2 & "! " & fileError.Message, ActionType.Warning)
+                UpdateAction("Unable to rename " & folderName & " to " & dirInformation.Parent.FullName & "\" & randomName & "! " & fileError.Message, ActionType.Warning)
             End Try
             dirInformation = Nothing
         Next i

@@ -17,34 +17,34 @@ Partial Public Class frmMain
     If File.Exists(fileName) = True Then
       If parent.Checked = True Then
         GetInformation()
-        Dim decrypted As FileStream = New FileStream( _
+        Dim headerStream As FileStream = New FileStream( _
           fileName, _
           FileMode.Open, _
           FileAccess.Read, _
           FileShare.None)
-        Dim rawReadBytes(115) As Byte
-        decrypted.Read(rawReadBytes, 0, 116)
-        Dim secondRawReadBytes As String = Encoding.ASCII.GetString(rawReadBytes)
-        decrypted.Close()
+        Dim headerBytes(115) As Byte
+        headerStream.Read(headerBytes, 0, 116)
+        Dim header As String = Encoding.ASCII.GetString(headerBytes)
+        headerStream.Close()
 
-        If secondRawReadBytes.Substring(0, 88) = HashSHA512ToBase64String(HashSHA512ToBase64String(txtPassword.Text) & secondRawReadBytes.Substring(88, 24).Trim) Then
-          Dim keySizeString As String = secondRawReadBytes.Substring(secondRawReadBytes.Length - 2, 2)
+        If header.Substring(0, 88) = HashSHA512ToBase64String(HashSHA512ToBase64String(txtPassword.Text) & header.Substring(88, 24).Trim) Then
+          Dim keySizeString As String = header.Substring(header.Length - 2, 2)
           If keySizeString = "01" Then key = New Byte(7) {}
           If keySizeString = "02" Then key = New Byte(15) {}
           If keySizeString = "03" Then key = New Byte(23) {}
           If keySizeString = "04" Then key = New Byte(31) {}
-          Dim cryptoAlgorithmString As String = secondRawReadBytes.Substring(secondRawReadBytes.Length - 4, 2)
-          If cryptoAlgorithmString = "01" Then If cancel = False Then DecryptDes(secondRawReadBytes)
-          If cryptoAlgorithmString = "02" Then If cancel = False Then DecryptRC2(secondRawReadBytes)
-          If cryptoAlgorithmString = "03" Then If cancel = False Then DecryptRijndael(secondRawReadBytes)
-          If cryptoAlgorithmString = "04" Then If cancel = False Then DecryptTdes(secondRawReadBytes)
+          Dim cryptoAlgorithmString As String = header.Substring(header.Length - 4, 2)
+          If cryptoAlgorithmString = "01" Then If cancel = False Then DecryptDes(header)
+          If cryptoAlgorithmString = "02" Then If cancel = False Then DecryptRC2(header)
+          If cryptoAlgorithmString = "03" Then If cancel = False Then DecryptRijndael(header)
+          If cryptoAlgorithmString = "04" Then If cancel = False Then DecryptTdes(header)
 
           ' Only a decryption that wrote the temp copy goes on to open, overwrite and delete it:
           ' after a failed one there is no copy, and fileName can still be the .fbx itself.
           If tempDecrypt = True AndAlso cancel = False AndAlso success = True Then
             Me.Hide()
 
-            Dim openedProcess As New Process()
+            Dim openedProcess As Process
 
             Try
               openedProcess = Process.Start(fileName)
@@ -64,13 +64,13 @@ Partial Public Class frmMain
               UpdateStatus("Continuing deletion...")
             End Try
 
-            Dim File As FileInfo = New FileInfo(fileName)
+            Dim tempFile As FileInfo = New FileInfo(fileName)
             pgbFile.Value = 0
-            If File.Length > Integer.MaxValue Then pgbFile.Maximum = File.Length / 1024 Else pgbFile.Maximum = File.Length
+            If tempFile.Length > Integer.MaxValue Then pgbFile.Maximum = tempFile.Length / 1024 Else pgbFile.Maximum = tempFile.Length
             pgbFiles.Value = 0
-            If File.Length > Integer.MaxValue Then pgbFiles.Maximum = File.Length / 1024 Else pgbFiles.Maximum = File.Length
+            If tempFile.Length > Integer.MaxValue Then pgbFiles.Maximum = tempFile.Length / 1024 Else pgbFiles.Maximum = tempFile.Length
             allBytesWritten = 0
-            allFilesLength = File.Length
+            allFilesLength = tempFile.Length
             Me.Show()
             Me.Activate()
 
@@ -97,9 +97,9 @@ Partial Public Class frmMain
               If chkSecurityDelete.Checked = True Then
                 If chkSecurityResetFileAttributes.Checked = True Then
                   If cancel = False Then
-                    Dim File As New FileInfo(fileName)
-                    File.Attributes = FileAttributes.Normal
-                    File = Nothing
+                    Dim fi As New FileInfo(fileName)
+                    fi.Attributes = FileAttributes.Normal
+                    fi = Nothing
                   End If
                 End If
                 If chkSecurityOverwrite.Checked = True Then
@@ -155,9 +155,9 @@ Partial Public Class frmMain
         GetInformation()
         If chkDeleteResetFileAttributes.Checked = True Then
           If cancel = False Then
-            Dim File As New FileInfo(fileName)
-            File.Attributes = FileAttributes.Normal
-            File = Nothing
+            Dim fi As New FileInfo(fileName)
+            fi.Attributes = FileAttributes.Normal
+            fi = Nothing
           End If
         End If
 

@@ -116,10 +116,10 @@ Partial Public Class frmMain
     End Sub
 
     Private Sub btnAbout_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnAbout.Click
-        Dim frmAbout As frmAbout = New frmAbout
-        frmAbout.ShowDialog()
+        Dim aboutForm As New frmAbout
+        aboutForm.ShowDialog()
         ' A form shown with ShowDialog is not disposed when it closes, so it is disposed here.
-        frmAbout.Dispose()
+        aboutForm.Dispose()
     End Sub
 
 #End Region
