@@ -24,9 +24,9 @@ Partial Public Class frmDecrypt
     End Sub
 
     Private Sub Decrypt()
-        Dim HashWord As String
+        Dim algorithm As String
 
-        ' Die letzten zwei Zeichen bestimmen die Schlüssellänge
+        ' The last two characters give the key length
         Select Case header.Substring(header.Length - 2, 2)
             Case "01"
                 key = New Byte(7) {}
@@ -38,15 +38,15 @@ Partial Public Class frmDecrypt
                 key = New Byte(31) {}
         End Select
 
-        ' HashWord auslesen und Cipher bestimmen
-        HashWord = header.Substring(header.Length - 4, 2)
-        If HashWord = "01" Then
+        ' The two before them give the algorithm
+        algorithm = header.Substring(header.Length - 4, 2)
+        If algorithm = "01" Then
             DecryptDES()
-        ElseIf HashWord = "02" Then
+        ElseIf algorithm = "02" Then
             DecryptRC2()
-        ElseIf HashWord = "03" Then
+        ElseIf algorithm = "03" Then
             DecryptRijndael()
-        ElseIf HashWord = "04" Then
+        ElseIf algorithm = "04" Then
             DecryptTDES()
         End If
 
@@ -67,16 +67,16 @@ Partial Public Class frmDecrypt
     Private Sub DecryptDES()
         Dim startTime As Date
         Dim endTime As Date
-        Dim FileProgress As FileStream
+        Dim FileEncrypted As FileStream
         Dim currentKB As Double
-        Dim totalKB As Long
-        Dim elapsedTime As TimeSpan
+        Dim totalBytes As Long
+        Dim timeLeft As TimeSpan
         Dim FileDecrypted As FileStream
         Dim Length As Integer
         Dim Buffer() As Byte
         Dim CryptoStream As System.Security.Cryptography.CryptoStream
-        Dim TMP As Long
-        Dim TMP2 As Long
+        Dim bytesRead As Long
+        Dim bytesLeft As Long
 
         startTime = Now
         Dim DES As New DESCryptoServiceProvider
@@ -115,12 +115,12 @@ Partial Public Class frmDecrypt
         DES.Key = key
         DES.IV = Convert.FromBase64String(header.Substring(88, 24).Trim)
 
-        FileProgress = New FileStream(Application.ExecutablePath, FileMode.Open, FileAccess.Read)
-        totalKB = FileProgress.Length
+        FileEncrypted = New FileStream(Application.ExecutablePath, FileMode.Open, FileAccess.Read)
+        totalBytes = FileEncrypted.Length
 
-        FileProgress.Position = exeLength + header.Length
+        FileEncrypted.Position = exeLength + header.Length
 
-        TMP = exeLength + header.Length
+        bytesRead = exeLength + header.Length
 
         If modAPI.GetDriveType(Path.GetPathRoot(Application.ExecutablePath)) = modAPI.DriveTypes.DRIVE_UNKNOWN OrElse _
             modAPI.GetDriveType(Path.GetPathRoot(Application.ExecutablePath)) = modAPI.DriveTypes.DRIVE_CDROM Then
@@ -133,45 +133,45 @@ Partial Public Class frmDecrypt
         CryptoStream = New CryptoStream(FileDecrypted, DES.CreateDecryptor, CryptoStreamMode.Write)
         Buffer = New Byte(32767) {}
 
-        If totalKB > Int32.MaxValue Then
-            pgbFile.Maximum = CInt(totalKB / 1024)
+        If totalBytes > Int32.MaxValue Then
+            pgbFile.Maximum = CInt(totalBytes / 1024)
         Else
-            pgbFile.Maximum = CInt(totalKB)
+            pgbFile.Maximum = CInt(totalBytes)
         End If
 
-        While TMP < totalKB
-            Length = FileProgress.Read(Buffer, 0, Buffer.Length)
+        While bytesRead < totalBytes
+            Length = FileEncrypted.Read(Buffer, 0, Buffer.Length)
             CryptoStream.Write(Buffer, 0, Length)
 
-            TMP = TMP + Length
+            bytesRead = bytesRead + Length
 
-            If totalKB > Int32.MaxValue Then
-                pgbFile.Value = CInt(TMP / 1024)
+            If totalBytes > Int32.MaxValue Then
+                pgbFile.Value = CInt(bytesRead / 1024)
             Else
-                pgbFile.Value = CInt(TMP)
+                pgbFile.Value = CInt(bytesRead)
             End If
 
             endTime = Now
 
-            currentKB = Math.Round(TMP / 1024 / endTime.Subtract(startTime).TotalSeconds, 2)
+            currentKB = Math.Round(bytesRead / 1024 / endTime.Subtract(startTime).TotalSeconds, 2)
             If currentKB = 0 Then
                 currentKB = 1
             End If
 
-            TMP2 = totalKB - TMP
+            bytesLeft = totalBytes - bytesRead
 
-            elapsedTime = TimeSpan.FromSeconds(Math.Round(TMP2 / 1024 / currentKB))
-            If totalKB <= 1024 Then
-                lblFileProgress.Text = "Decrypting " & FileName & ". " & TMP & " of " & totalKB & " bytes done (" & CDbl(TMP / totalKB * 100).ToString("##0.00") & " %) @ " & currentKB.ToString("#,##0.00") & " KB/s - Time left: " & elapsedTime.ToString.Substring(0, 8) & "."
+            timeLeft = TimeSpan.FromSeconds(Math.Round(bytesLeft / 1024 / currentKB))
+            If totalBytes <= 1024 Then
+                lblFileProgress.Text = "Decrypting " & FileName & ". " & bytesRead & " of " & totalBytes & " bytes done (" & CDbl(bytesRead / totalBytes * 100).ToString("##0.00") & " %) @ " & currentKB.ToString("#,##0.00") & " KB/s - Time left: " & timeLeft.ToString.Substring(0, 8) & "."
             Else
-                If (totalKB / 1024) <= 1024 Then
-                    lblFileProgress.Text = "Decrypting " & FileName & ". " & (TMP / 1024).ToString("#,##0.00") & " of " & (totalKB / 1024).ToString("#,##0.00") & " KB done (" & CDbl(TMP / totalKB * 100).ToString("##0.00") & " %) @ " & currentKB.ToString("#,##0.00") & " KB/s - Time left: " & elapsedTime.ToString.Substring(0, 8) & "."
+                If (totalBytes / 1024) <= 1024 Then
+                    lblFileProgress.Text = "Decrypting " & FileName & ". " & (bytesRead / 1024).ToString("#,##0.00") & " of " & (totalBytes / 1024).ToString("#,##0.00") & " KB done (" & CDbl(bytesRead / totalBytes * 100).ToString("##0.00") & " %) @ " & currentKB.ToString("#,##0.00") & " KB/s - Time left: " & timeLeft.ToString.Substring(0, 8) & "."
                 Else
-                    If ((totalKB / 1024) / 1024) <= 1024 Then
-                        lblFileProgress.Text = "Decrypting " & FileName & ". " & ((TMP / 1024) / 1024).ToString("#,##0.00") & " of " & ((totalKB / 1024) / 1024).ToString("#,##0.00") & " MB done (" & CDbl(TMP / totalKB * 100).ToString("##0.00") & " %) @ " & currentKB.ToString("#,##0.00") & " KB/s - Time left: " & elapsedTime.ToString.Substring(0, 8) & "."
+                    If ((totalBytes / 1024) / 1024) <= 1024 Then
+                        lblFileProgress.Text = "Decrypting " & FileName & ". " & ((bytesRead / 1024) / 1024).ToString("#,##0.00") & " of " & ((totalBytes / 1024) / 1024).ToString("#,##0.00") & " MB done (" & CDbl(bytesRead / totalBytes * 100).ToString("##0.00") & " %) @ " & currentKB.ToString("#,##0.00") & " KB/s - Time left: " & timeLeft.ToString.Substring(0, 8) & "."
                     Else
-                        If (((totalKB / 1024) / 1024) / 1024) <= 1024 Then
-                            lblFileProgress.Text = "Decrypting " & FileName & ". " & (((TMP / 1024) / 1024) / 1024).ToString("#,##0.00") & " of " & (((totalKB / 1024) / 1024) / 1024).ToString("#,##0.00") & " GB done (" & CDbl(TMP / totalKB * 100).ToString("##0.00") & " %) @ " & currentKB.ToString("#,##0.00") & " KB/s - Time left: " & elapsedTime.ToString.Substring(0, 8) & "."
+                        If (((totalBytes / 1024) / 1024) / 1024) <= 1024 Then
+                            lblFileProgress.Text = "Decrypting " & FileName & ". " & (((bytesRead / 1024) / 1024) / 1024).ToString("#,##0.00") & " of " & (((totalBytes / 1024) / 1024) / 1024).ToString("#,##0.00") & " GB done (" & CDbl(bytesRead / totalBytes * 100).ToString("##0.00") & " %) @ " & currentKB.ToString("#,##0.00") & " KB/s - Time left: " & timeLeft.ToString.Substring(0, 8) & "."
                         End If
                     End If
                 End If
@@ -183,7 +183,7 @@ Partial Public Class frmDecrypt
         CryptoStream.FlushFinalBlock()
         CryptoStream.Close()
         FileDecrypted.Close()
-        FileProgress.Close()
+        FileEncrypted.Close()
         DES.Clear()
         endTime = Now
 
@@ -191,16 +191,16 @@ Partial Public Class frmDecrypt
     Private Sub DecryptRC2()
         Dim startTime As Date
         Dim endTime As Date
-        Dim FileProgress As FileStream
+        Dim FileEncrypted As FileStream
         Dim currentKB As Double
-        Dim totalKB As Long
-        Dim elapsedTime As TimeSpan
+        Dim totalBytes As Long
+        Dim timeLeft As TimeSpan
         Dim FileDecrypted As FileStream
         Dim Length As Integer
         Dim Buffer() As Byte
         Dim CryptoStream As System.Security.Cryptography.CryptoStream
-        Dim TMP As Long
-        Dim TMP2 As Long
+        Dim bytesRead As Long
+        Dim bytesLeft As Long
 
         startTime = Now
         Dim RC2 As New RC2CryptoServiceProvider
@@ -239,12 +239,12 @@ Partial Public Class frmDecrypt
         RC2.Key = key
         RC2.IV = Convert.FromBase64String(header.Substring(88, 24).Trim)
 
-        FileProgress = New FileStream(Application.ExecutablePath, FileMode.Open, FileAccess.Read)
-        totalKB = FileProgress.Length
+        FileEncrypted = New FileStream(Application.ExecutablePath, FileMode.Open, FileAccess.Read)
+        totalBytes = FileEncrypted.Length
 
-        FileProgress.Position = exeLength + header.Length
+        FileEncrypted.Position = exeLength + header.Length
 
-        TMP = exeLength + header.Length
+        bytesRead = exeLength + header.Length
 
         If modAPI.GetDriveType(Path.GetPathRoot(Application.ExecutablePath)) = modAPI.DriveTypes.DRIVE_UNKNOWN OrElse _
             modAPI.GetDriveType(Path.GetPathRoot(Application.ExecutablePath)) = modAPI.DriveTypes.DRIVE_CDROM Then
@@ -256,46 +256,46 @@ Partial Public Class frmDecrypt
         FileDecrypted.SetLength(0)
         CryptoStream = New CryptoStream(FileDecrypted, RC2.CreateDecryptor, CryptoStreamMode.Write)
         Buffer = New Byte(32767) {}
-        If totalKB > Int32.MaxValue Then
-            pgbFile.Maximum = CInt(totalKB / 1024)
+        If totalBytes > Int32.MaxValue Then
+            pgbFile.Maximum = CInt(totalBytes / 1024)
         Else
-            pgbFile.Maximum = CInt(totalKB)
+            pgbFile.Maximum = CInt(totalBytes)
         End If
 
-        While TMP < totalKB
-            Length = FileProgress.Read(Buffer, 0, Buffer.Length)
+        While bytesRead < totalBytes
+            Length = FileEncrypted.Read(Buffer, 0, Buffer.Length)
             CryptoStream.Write(Buffer, 0, Length)
 
-            TMP = TMP + Length
+            bytesRead = bytesRead + Length
 
-            If totalKB > Int32.MaxValue Then
-                pgbFile.Value = CInt(TMP / 1024)
+            If totalBytes > Int32.MaxValue Then
+                pgbFile.Value = CInt(bytesRead / 1024)
             Else
-                pgbFile.Value = CInt(TMP)
+                pgbFile.Value = CInt(bytesRead)
             End If
 
             endTime = Now
 
-            currentKB = Math.Round(TMP / 1024 / endTime.Subtract(startTime).TotalSeconds, 2)
+            currentKB = Math.Round(bytesRead / 1024 / endTime.Subtract(startTime).TotalSeconds, 2)
             If currentKB = 0 Then
                 currentKB = 1
             End If
 
-            TMP2 = totalKB - TMP
+            bytesLeft = totalBytes - bytesRead
 
-            elapsedTime = TimeSpan.FromSeconds(Math.Round(TMP2 / 1024 / currentKB))
+            timeLeft = TimeSpan.FromSeconds(Math.Round(bytesLeft / 1024 / currentKB))
 
-            If totalKB <= 1024 Then
-                lblFileProgress.Text = "Decrypting " & FileName & ". " & TMP & " of " & totalKB & " bytes done (" & CDbl(TMP / totalKB * 100).ToString("##0.00") & " %) @ " & currentKB.ToString("#,##0.00") & " KB/s - Time left: " & elapsedTime.ToString.Substring(0, 8) & "."
+            If totalBytes <= 1024 Then
+                lblFileProgress.Text = "Decrypting " & FileName & ". " & bytesRead & " of " & totalBytes & " bytes done (" & CDbl(bytesRead / totalBytes * 100).ToString("##0.00") & " %) @ " & currentKB.ToString("#,##0.00") & " KB/s - Time left: " & timeLeft.ToString.Substring(0, 8) & "."
             Else
-                If (totalKB / 1024) <= 1024 Then
-                    lblFileProgress.Text = "Decrypting " & FileName & ". " & (TMP / 1024).ToString("#,##0.00") & " of " & (totalKB / 1024).ToString("#,##0.00") & " KB done (" & CDbl(TMP / totalKB * 100).ToString("##0.00") & " %) @ " & currentKB.ToString("#,##0.00") & " KB/s - Time left: " & elapsedTime.ToString.Substring(0, 8) & "."
+                If (totalBytes / 1024) <= 1024 Then
+                    lblFileProgress.Text = "Decrypting " & FileName & ". " & (bytesRead / 1024).ToString("#,##0.00") & " of " & (totalBytes / 1024).ToString("#,##0.00") & " KB done (" & CDbl(bytesRead / totalBytes * 100).ToString("##0.00") & " %) @ " & currentKB.ToString("#,##0.00") & " KB/s - Time left: " & timeLeft.ToString.Substring(0, 8) & "."
                 Else
-                    If ((totalKB / 1024) / 1024) <= 1024 Then
-                        lblFileProgress.Text = "Decrypting " & FileName & ". " & ((TMP / 1024) / 1024).ToString("#,##0.00") & " of " & ((totalKB / 1024) / 1024).ToString("#,##0.00") & " MB done (" & CDbl(TMP / totalKB * 100).ToString("##0.00") & " %) @ " & currentKB.ToString("#,##0.00") & " KB/s - Time left: " & elapsedTime.ToString.Substring(0, 8) & "."
+                    If ((totalBytes / 1024) / 1024) <= 1024 Then
+                        lblFileProgress.Text = "Decrypting " & FileName & ". " & ((bytesRead / 1024) / 1024).ToString("#,##0.00") & " of " & ((totalBytes / 1024) / 1024).ToString("#,##0.00") & " MB done (" & CDbl(bytesRead / totalBytes * 100).ToString("##0.00") & " %) @ " & currentKB.ToString("#,##0.00") & " KB/s - Time left: " & timeLeft.ToString.Substring(0, 8) & "."
                     Else
-                        If (((totalKB / 1024) / 1024) / 1024) <= 1024 Then
-                            lblFileProgress.Text = "Decrypting " & FileName & ". " & (((TMP / 1024) / 1024) / 1024).ToString("#,##0.00") & " of " & (((totalKB / 1024) / 1024) / 1024).ToString("#,##0.00") & " GB done (" & CDbl(TMP / totalKB * 100).ToString("##0.00") & " %) @ " & currentKB.ToString("#,##0.00") & " KB/s - Time left: " & elapsedTime.ToString.Substring(0, 8) & "."
+                        If (((totalBytes / 1024) / 1024) / 1024) <= 1024 Then
+                            lblFileProgress.Text = "Decrypting " & FileName & ". " & (((bytesRead / 1024) / 1024) / 1024).ToString("#,##0.00") & " of " & (((totalBytes / 1024) / 1024) / 1024).ToString("#,##0.00") & " GB done (" & CDbl(bytesRead / totalBytes * 100).ToString("##0.00") & " %) @ " & currentKB.ToString("#,##0.00") & " KB/s - Time left: " & timeLeft.ToString.Substring(0, 8) & "."
                         End If
                     End If
                 End If
@@ -306,7 +306,7 @@ Partial Public Class frmDecrypt
         CryptoStream.FlushFinalBlock()
         CryptoStream.Close()
         FileDecrypted.Close()
-        FileProgress.Close()
+        FileEncrypted.Close()
         RC2.Clear()
         endTime = Now
 
@@ -314,16 +314,16 @@ Partial Public Class frmDecrypt
     Private Sub DecryptRijndael()
         Dim startTime As Date
         Dim endTime As Date
-        Dim FileProgress As FileStream
+        Dim FileEncrypted As FileStream
         Dim currentKB As Double
-        Dim totalKB As Long
-        Dim elapsedTime As TimeSpan
+        Dim totalBytes As Long
+        Dim timeLeft As TimeSpan
         Dim fileDecrypted As FileStream
         Dim Length As Integer
         Dim Buffer() As Byte
         Dim CryptoStream As System.Security.Cryptography.CryptoStream
-        Dim TMP As Long
-        Dim TMP2 As Long
+        Dim bytesRead As Long
+        Dim bytesLeft As Long
 
         startTime = Now
         Dim Rijndael As New RijndaelManaged
@@ -362,11 +362,11 @@ Partial Public Class frmDecrypt
         Rijndael.Key = key
         Rijndael.IV = Convert.FromBase64String(header.Substring(88, 24).Trim)
 
-        FileProgress = New FileStream(Application.ExecutablePath, FileMode.Open, FileAccess.Read)
-        totalKB = FileProgress.Length
+        FileEncrypted = New FileStream(Application.ExecutablePath, FileMode.Open, FileAccess.Read)
+        totalBytes = FileEncrypted.Length
 
-        FileProgress.Position = exeLength + header.Length
-        TMP = exeLength + header.Length
+        FileEncrypted.Position = exeLength + header.Length
+        bytesRead = exeLength + header.Length
 
         If modAPI.GetDriveType(Path.GetPathRoot(Application.ExecutablePath)) = modAPI.DriveTypes.DRIVE_UNKNOWN OrElse _
             modAPI.GetDriveType(Path.GetPathRoot(Application.ExecutablePath)) = modAPI.DriveTypes.DRIVE_CDROM Then
@@ -378,46 +378,46 @@ Partial Public Class frmDecrypt
         fileDecrypted.SetLength(0)
         CryptoStream = New CryptoStream(fileDecrypted, Rijndael.CreateDecryptor, CryptoStreamMode.Write)
         Buffer = New Byte(32767) {}
-        If totalKB > Int32.MaxValue Then
-            pgbFile.Maximum = CInt(totalKB / 1024)
+        If totalBytes > Int32.MaxValue Then
+            pgbFile.Maximum = CInt(totalBytes / 1024)
         Else
-            pgbFile.Maximum = CInt(totalKB)
+            pgbFile.Maximum = CInt(totalBytes)
         End If
 
-        While TMP < totalKB
-            Length = FileProgress.Read(Buffer, 0, Buffer.Length)
+        While bytesRead < totalBytes
+            Length = FileEncrypted.Read(Buffer, 0, Buffer.Length)
             CryptoStream.Write(Buffer, 0, Length)
 
-            TMP = TMP + Length
+            bytesRead = bytesRead + Length
 
-            If totalKB > Int32.MaxValue Then
-                pgbFile.Value = CInt(TMP / 1024)
+            If totalBytes > Int32.MaxValue Then
+                pgbFile.Value = CInt(bytesRead / 1024)
             Else
-                pgbFile.Value = CInt(TMP)
+                pgbFile.Value = CInt(bytesRead)
             End If
 
             endTime = Now
 
-            currentKB = Math.Round(TMP / 1024 / endTime.Subtract(startTime).TotalSeconds, 2)
+            currentKB = Math.Round(bytesRead / 1024 / endTime.Subtract(startTime).TotalSeconds, 2)
             If currentKB = 0 Then
                 currentKB = 1
             End If
 
-            TMP2 = totalKB - TMP
+            bytesLeft = totalBytes - bytesRead
 
-            elapsedTime = TimeSpan.FromSeconds(Math.Round(TMP2 / 1024 / currentKB))
+            timeLeft = TimeSpan.FromSeconds(Math.Round(bytesLeft / 1024 / currentKB))
 
-            If totalKB <= 1024 Then
-                lblFileProgress.Text = "Decrypting " & FileName & ". " & TMP & " of " & totalKB & " bytes done (" & CDbl(TMP / totalKB * 100).ToString("##0.00") & " %) @ " & currentKB.ToString("#,##0.00") & " KB/s - Time left: " & elapsedTime.ToString.Substring(0, 8) & "."
+            If totalBytes <= 1024 Then
+                lblFileProgress.Text = "Decrypting " & FileName & ". " & bytesRead & " of " & totalBytes & " bytes done (" & CDbl(bytesRead / totalBytes * 100).ToString("##0.00") & " %) @ " & currentKB.ToString("#,##0.00") & " KB/s - Time left: " & timeLeft.ToString.Substring(0, 8) & "."
             Else
-                If (totalKB / 1024) <= 1024 Then
-                    lblFileProgress.Text = "Decrypting " & FileName & ". " & (TMP / 1024).ToString("#,##0.00") & " of " & (totalKB / 1024).ToString("#,##0.00") & " KB done (" & CDbl(TMP / totalKB * 100).ToString("##0.00") & " %) @ " & currentKB.ToString("#,##0.00") & " KB/s - Time left: " & elapsedTime.ToString.Substring(0, 8) & "."
+                If (totalBytes / 1024) <= 1024 Then
+                    lblFileProgress.Text = "Decrypting " & FileName & ". " & (bytesRead / 1024).ToString("#,##0.00") & " of " & (totalBytes / 1024).ToString("#,##0.00") & " KB done (" & CDbl(bytesRead / totalBytes * 100).ToString("##0.00") & " %) @ " & currentKB.ToString("#,##0.00") & " KB/s - Time left: " & timeLeft.ToString.Substring(0, 8) & "."
                 Else
-                    If ((totalKB / 1024) / 1024) <= 1024 Then
-                        lblFileProgress.Text = "Decrypting " & FileName & ". " & ((TMP / 1024) / 1024).ToString("#,##0.00") & " of " & ((totalKB / 1024) / 1024).ToString("#,##0.00") & " MB done (" & CDbl(TMP / totalKB * 100).ToString("##0.00") & " %) @ " & currentKB.ToString("#,##0.00") & " KB/s - Time left: " & elapsedTime.ToString.Substring(0, 8) & "."
+                    If ((totalBytes / 1024) / 1024) <= 1024 Then
+                        lblFileProgress.Text = "Decrypting " & FileName & ". " & ((bytesRead / 1024) / 1024).ToString("#,##0.00") & " of " & ((totalBytes / 1024) / 1024).ToString("#,##0.00") & " MB done (" & CDbl(bytesRead / totalBytes * 100).ToString("##0.00") & " %) @ " & currentKB.ToString("#,##0.00") & " KB/s - Time left: " & timeLeft.ToString.Substring(0, 8) & "."
                     Else
-                        If (((totalKB / 1024) / 1024) / 1024) <= 1024 Then
-                            lblFileProgress.Text = "Decrypting " & FileName & ". " & (((TMP / 1024) / 1024) / 1024).ToString("#,##0.00") & " of " & (((totalKB / 1024) / 1024) / 1024).ToString("#,##0.00") & " GB done (" & CDbl(TMP / totalKB * 100).ToString("##0.00") & " %) @ " & currentKB.ToString("#,##0.00") & " KB/s - Time left: " & elapsedTime.ToString.Substring(0, 8) & "."
+                        If (((totalBytes / 1024) / 1024) / 1024) <= 1024 Then
+                            lblFileProgress.Text = "Decrypting " & FileName & ". " & (((bytesRead / 1024) / 1024) / 1024).ToString("#,##0.00") & " of " & (((totalBytes / 1024) / 1024) / 1024).ToString("#,##0.00") & " GB done (" & CDbl(bytesRead / totalBytes * 100).ToString("##0.00") & " %) @ " & currentKB.ToString("#,##0.00") & " KB/s - Time left: " & timeLeft.ToString.Substring(0, 8) & "."
                         End If
                     End If
                 End If
@@ -428,7 +428,7 @@ Partial Public Class frmDecrypt
         CryptoStream.FlushFinalBlock()
         CryptoStream.Close()
         fileDecrypted.Close()
-        FileProgress.Close()
+        FileEncrypted.Close()
         Rijndael.Clear()
         endTime = Now
 
@@ -436,19 +436,19 @@ Partial Public Class frmDecrypt
     Private Sub DecryptTDES()
         Dim startTime As Date
         Dim endTime As Date
-        Dim FileProgress As FileStream
+        Dim FileEncrypted As FileStream
         Dim currentKB As Double
-        Dim totalKB As Long
-        Dim elapsedTime As TimeSpan
+        Dim totalBytes As Long
+        Dim timeLeft As TimeSpan
         Dim FileDecrypted As FileStream
         Dim Length As Integer
         Dim Buffer() As Byte
         Dim CryptoStream As System.Security.Cryptography.CryptoStream
-        Dim TMP As Long
-        Dim TMP2 As Long
+        Dim bytesRead As Long
+        Dim bytesLeft As Long
 
         startTime = Now
-        Dim Triple3DES As New TripleDESCryptoServiceProvider
+        Dim TDES As New TripleDESCryptoServiceProvider
         Dim exeFile As FileInfo = New FileInfo(Application.ExecutablePath)
         Dim FileName As String = exeFile.Name
         exeFile = Nothing
@@ -481,15 +481,15 @@ Partial Public Class frmDecrypt
         End If
 
         Array.Copy(password, key, key.Length)
-        Triple3DES.Key = key
-        Triple3DES.IV = Convert.FromBase64String(header.Substring(88, 24).Trim)
+        TDES.Key = key
+        TDES.IV = Convert.FromBase64String(header.Substring(88, 24).Trim)
 
-        FileProgress = New FileStream(Application.ExecutablePath, FileMode.Open, FileAccess.Read)
-        totalKB = FileProgress.Length
+        FileEncrypted = New FileStream(Application.ExecutablePath, FileMode.Open, FileAccess.Read)
+        totalBytes = FileEncrypted.Length
 
-        FileProgress.Position = exeLength + header.Length
+        FileEncrypted.Position = exeLength + header.Length
 
-        TMP = exeLength + header.Length
+        bytesRead = exeLength + header.Length
 
         If modAPI.GetDriveType(Path.GetPathRoot(Application.ExecutablePath)) = modAPI.DriveTypes.DRIVE_UNKNOWN OrElse _
             modAPI.GetDriveType(Path.GetPathRoot(Application.ExecutablePath)) = modAPI.DriveTypes.DRIVE_CDROM Then
@@ -499,48 +499,48 @@ Partial Public Class frmDecrypt
         End If
 
         FileDecrypted.SetLength(0)
-        CryptoStream = New CryptoStream(FileDecrypted, Triple3DES.CreateDecryptor, CryptoStreamMode.Write)
+        CryptoStream = New CryptoStream(FileDecrypted, TDES.CreateDecryptor, CryptoStreamMode.Write)
         Buffer = New Byte(32767) {}
-        If totalKB > Int32.MaxValue Then
-            pgbFile.Maximum = CInt(totalKB / 1024)
+        If totalBytes > Int32.MaxValue Then
+            pgbFile.Maximum = CInt(totalBytes / 1024)
         Else
-            pgbFile.Maximum = CInt(totalKB)
+            pgbFile.Maximum = CInt(totalBytes)
         End If
 
-        While TMP < totalKB
-            Length = FileProgress.Read(Buffer, 0, Buffer.Length)
+        While bytesRead < totalBytes
+            Length = FileEncrypted.Read(Buffer, 0, Buffer.Length)
             CryptoStream.Write(Buffer, 0, Length)
 
-            TMP = TMP + Length
+            bytesRead = bytesRead + Length
 
-            If totalKB > Int32.MaxValue Then
-                pgbFile.Value = CInt(TMP / 1024)
+            If totalBytes > Int32.MaxValue Then
+                pgbFile.Value = CInt(bytesRead / 1024)
             Else
-                pgbFile.Value = CInt(TMP)
+                pgbFile.Value = CInt(bytesRead)
             End If
 
             endTime = Now
 
-            currentKB = Math.Round(TMP / 1024 / endTime.Subtract(startTime).TotalSeconds, 2)
+            currentKB = Math.Round(bytesRead / 1024 / endTime.Subtract(startTime).TotalSeconds, 2)
             If currentKB = 0 Then
                 currentKB = 1
             End If
 
-            TMP2 = totalKB - TMP
+            bytesLeft = totalBytes - bytesRead
 
-            elapsedTime = TimeSpan.FromSeconds(Math.Round(TMP2 / 1024 / currentKB))
+            timeLeft = TimeSpan.FromSeconds(Math.Round(bytesLeft / 1024 / currentKB))
 
-            If totalKB <= 1024 Then
-                lblFileProgress.Text = "Decrypting " & FileName & ". " & TMP & " of " & totalKB & " bytes done (" & CDbl(TMP / totalKB * 100).ToString("##0.00") & " %) @ " & currentKB.ToString("#,##0.00") & " KB/s - Time left: " & elapsedTime.ToString.Substring(0, 8) & "."
+            If totalBytes <= 1024 Then
+                lblFileProgress.Text = "Decrypting " & FileName & ". " & bytesRead & " of " & totalBytes & " bytes done (" & CDbl(bytesRead / totalBytes * 100).ToString("##0.00") & " %) @ " & currentKB.ToString("#,##0.00") & " KB/s - Time left: " & timeLeft.ToString.Substring(0, 8) & "."
             Else
-                If (totalKB / 1024) <= 1024 Then
-                    lblFileProgress.Text = "Decrypting " & FileName & ". " & (TMP / 1024).ToString("#,##0.00") & " of " & (totalKB / 1024).ToString("#,##0.00") & " KB done (" & CDbl(TMP / totalKB * 100).ToString("##0.00") & " %) @ " & currentKB.ToString("#,##0.00") & " KB/s - Time left: " & elapsedTime.ToString.Substring(0, 8) & "."
+                If (totalBytes / 1024) <= 1024 Then
+                    lblFileProgress.Text = "Decrypting " & FileName & ". " & (bytesRead / 1024).ToString("#,##0.00") & " of " & (totalBytes / 1024).ToString("#,##0.00") & " KB done (" & CDbl(bytesRead / totalBytes * 100).ToString("##0.00") & " %) @ " & currentKB.ToString("#,##0.00") & " KB/s - Time left: " & timeLeft.ToString.Substring(0, 8) & "."
                 Else
-                    If ((totalKB / 1024) / 1024) <= 1024 Then
-                        lblFileProgress.Text = "Decrypting " & FileName & ". " & ((TMP / 1024) / 1024).ToString("#,##0.00") & " of " & ((totalKB / 1024) / 1024).ToString("#,##0.00") & " MB done (" & CDbl(TMP / totalKB * 100).ToString("##0.00") & " %) @ " & currentKB.ToString("#,##0.00") & " KB/s - Time left: " & elapsedTime.ToString.Substring(0, 8) & "."
+                    If ((totalBytes / 1024) / 1024) <= 1024 Then
+                        lblFileProgress.Text = "Decrypting " & FileName & ". " & ((bytesRead / 1024) / 1024).ToString("#,##0.00") & " of " & ((totalBytes / 1024) / 1024).ToString("#,##0.00") & " MB done (" & CDbl(bytesRead / totalBytes * 100).ToString("##0.00") & " %) @ " & currentKB.ToString("#,##0.00") & " KB/s - Time left: " & timeLeft.ToString.Substring(0, 8) & "."
                     Else
-                        If (((totalKB / 1024) / 1024) / 1024) <= 1024 Then
-                            lblFileProgress.Text = "Decrypting " & FileName & ". " & (((TMP / 1024) / 1024) / 1024).ToString("#,##0.00") & " of " & (((totalKB / 1024) / 1024) / 1024).ToString("#,##0.00") & " GB done (" & CDbl(TMP / totalKB * 100).ToString("##0.00") & " %) @ " & currentKB.ToString("#,##0.00") & " KB/s - Time left: " & elapsedTime.ToString.Substring(0, 8) & "."
+                        If (((totalBytes / 1024) / 1024) / 1024) <= 1024 Then
+                            lblFileProgress.Text = "Decrypting " & FileName & ". " & (((bytesRead / 1024) / 1024) / 1024).ToString("#,##0.00") & " of " & (((totalBytes / 1024) / 1024) / 1024).ToString("#,##0.00") & " GB done (" & CDbl(bytesRead / totalBytes * 100).ToString("##0.00") & " %) @ " & currentKB.ToString("#,##0.00") & " KB/s - Time left: " & timeLeft.ToString.Substring(0, 8) & "."
                         End If
                     End If
                 End If
@@ -551,8 +551,8 @@ Partial Public Class frmDecrypt
         CryptoStream.FlushFinalBlock()
         CryptoStream.Close()
         FileDecrypted.Close()
-        FileProgress.Close()
-        Triple3DES.Clear()
+        FileEncrypted.Close()
+        TDES.Clear()
         endTime = Now
 
     End Sub

@@ -28,29 +28,29 @@ Public Class frmMain
 
     Private Sub btnOK_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnOK.Click
 
-        Dim intStrLen As Integer = 116
+        Dim headerLength As Integer = 116
 
-        Dim DestinationStream As New System.IO.FileStream(Application.ExecutablePath, IO.FileMode.Open, IO.FileAccess.Read, IO.FileShare.ReadWrite)
+        Dim exeStream As New System.IO.FileStream(Application.ExecutablePath, IO.FileMode.Open, IO.FileAccess.Read, IO.FileShare.ReadWrite)
 
-        DestinationStream.Position = exeLength
+        exeStream.Position = exeLength
 
-        Dim bytArray(intStrLen - 1) As Byte
+        Dim headerBytes(headerLength - 1) As Byte
 
-        DestinationStream.Read(bytArray, 0, intStrLen)
-        DestinationStream.Close()
-        DestinationStream = Nothing
+        exeStream.Read(headerBytes, 0, headerLength)
+        exeStream.Close()
+        exeStream = Nothing
 
-        Dim strPassword As String = System.Text.Encoding.ASCII.GetString(bytArray)
+        Dim header As String = System.Text.Encoding.ASCII.GetString(headerBytes)
 
-        Array.Clear(bytArray, 0, bytArray.Length)
+        Array.Clear(headerBytes, 0, headerBytes.Length)
 
-        If Not strPassword.Substring(0, 88) = HashSHA512ToBase64String(HashSHA512ToBase64String(Me.txtPassword.Text) & strPassword.Substring(88, 24).Trim) Then
+        If Not header.Substring(0, 88) = HashSHA512ToBase64String(HashSHA512ToBase64String(Me.txtPassword.Text) & header.Substring(88, 24).Trim) Then
             MessageBox.Show("The password you entered is not correct. Please try again.", "Password", MessageBoxButtons.OK, MessageBoxIcon.Error)
             Exit Sub
         Else
             Me.Enabled = False
-            Dim frmCrypto As New frmDecrypt(strPassword, HashSHA512ToByteArray(Me.txtPassword.Text), Me.chkOpen.Checked)
-            frmCrypto.ShowDialog()
+            Dim decryptForm As New frmDecrypt(header, HashSHA512ToByteArray(Me.txtPassword.Text), Me.chkOpen.Checked)
+            decryptForm.ShowDialog()
             ' Mono does not close a disabled form, so the form is enabled again to close.
             Me.Enabled = True
             Me.Close()
@@ -65,8 +65,8 @@ Public Class frmMain
 
     Private Sub frmMain_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         If System.Environment.OSVersion.Version.Major < 5 Then
-            Me.txtPassword.PasswordChar = System.Convert.ToChar("*")
-            Me.txtPasswordConfirm.PasswordChar = System.Convert.ToChar("*")
+            Me.txtPassword.PasswordChar = "*"c
+            Me.txtPasswordConfirm.PasswordChar = "*"c
         End If
     End Sub
 End Class
