@@ -11,15 +11,15 @@ Imports TormeRix.FB2004ShellExtension.TormeRix
     ''' </summary>
     Public Overrides Function OnGetInfoTip(ByVal flags As ShellExtensions.QueryInfoFlags) As String
         Dim fs As New FileStream(Filename, FileMode.Open, FileAccess.Read, FileShare.ReadWrite)
-        Dim fileString(115) As Byte
-        Dim fbLine As String
+        Dim headerBytes(115) As Byte
+        Dim header As String
 
         ' A shorter file fills fewer bytes and the rest stays zero, so the codes match no case and
         ' add no line.
         Dim fsLen As Long
         Try
-            fs.Read(fileString, 0, 116)
-            fbLine = System.Text.Encoding.ASCII.GetString(fileString)
+            fs.Read(headerBytes, 0, 116)
+            header = System.Text.Encoding.ASCII.GetString(headerBytes)
             fsLen = fs.Length
         Finally
             fs.Close()
@@ -27,7 +27,7 @@ Imports TormeRix.FB2004ShellExtension.TormeRix
 
         Dim ttips As String = "Protected by FileBarricader 2004" & vbCrLf
 
-        Dim Algorithm As String = fbLine.Substring(fbLine.Length - 4, 2)
+        Dim Algorithm As String = header.Substring(header.Length - 4, 2)
 
         ' An unknown algorithm or strength code adds no line to the tip.
         Select Case Algorithm
@@ -41,7 +41,7 @@ Imports TormeRix.FB2004ShellExtension.TormeRix
                 ttips &= "Algorithm: TripleDES" & vbCrLf
         End Select
 
-        Dim Strength As String = fbLine.Substring(fbLine.Length - 2, 2)
+        Dim Strength As String = header.Substring(header.Length - 2, 2)
 
         Select Case Strength
             Case "01"

@@ -98,11 +98,11 @@ Public MustInherit Class InfoTipHandlerBase
                            Implements ComDefs.IQueryInfo.GetInfoTip
         ' The tip is returned in COM task memory and the caller frees it. A tip of Nothing
         ' yields IntPtr.Zero.
-        Dim tsrip As String
+        Dim tipText As String
         ' get infotip from derived class
-        tsrip = OnGetInfoTip(Flags)
+        tipText = OnGetInfoTip(Flags)
         ' return value to the explorer
-        Tip = Marshal.StringToCoTaskMemUni(tsrip)
+        Tip = Marshal.StringToCoTaskMemUni(tipText)
     End Sub ' GetInfoTip
 
     <EditorBrowsable(EditorBrowsableState.Never)> _
@@ -119,7 +119,7 @@ Public MustInherit Class InfoTipHandlerBase
         Common.RegisterExtension(t, "{00021500-0000-0000-C000-000000000046}")
     End Sub ' ComReg
 
-    ' <summary< 
+    ' <summary>
     ' Unregister the component as an Infotip Handler
     ' </summary>
     <EditorBrowsable(EditorBrowsableState.Never), ComUnregisterFunction()> _

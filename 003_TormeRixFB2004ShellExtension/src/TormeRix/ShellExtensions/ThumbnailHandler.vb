@@ -14,16 +14,12 @@ Namespace TormeRix.ShellExtensions
 End Enum
 
 ''' <summary>
-''' ThumbnailHandlerBase class Provides a very useful base class
-''' for inheriting from.
+''' Base for thumbnail handlers. The shell passes the path through Load, asks for the location
+''' and size through GetLocation, then asks Extract for the bitmap.
 ''' </summary>
 Public MustInherit Class ThumbnailHandlerBase
     Implements ComDefs.IExtractImage, ComDefs.IExtractImage2, UCOMIPersistFile
 
-    ''' <summary>
-    ''' Base for thumbnail handlers. The shell passes the path through Load, asks for the location
-    ''' and size through GetLocation, then asks Extract for the bitmap.
-    ''' </summary>
     <EditorBrowsableAttribute(EditorBrowsableState.Never)> Private m_FileName As String
     <EditorBrowsableAttribute(EditorBrowsableState.Never)> Private m_Size As Size
     <EditorBrowsableAttribute(EditorBrowsableState.Never)> Private m_ColorDepth As Integer
@@ -141,15 +137,15 @@ Public MustInherit Class ThumbnailHandlerBase
 
         ' Any failure is swallowed, and the out values keep what was set before the error.
         Try
-            Dim nStr() As Char = GetThumbnailLocation.ToCharArray
+            Dim location() As Char = GetThumbnailLocation.ToCharArray
             ' pdwFlags is written after GetThumbnailLocation runs, so an override can change Flags
             ' there.
             pdwFlags = m_Flags
             pdwPriority = GetPriority
             ' cch counts characters, the terminating null included. A 300-character location with a
             ' 260-character buffer copies 259 and the null.
-            If nStr.Length < cch Then cch = nStr.Length + 1
-            Marshal.Copy(nStr, 0, New IntPtr(pszPathBuffer), cch - 1)
+            If location.Length < cch Then cch = location.Length + 1
+            Marshal.Copy(location, 0, New IntPtr(pszPathBuffer), cch - 1)
             Marshal.WriteInt16(New IntPtr(pszPathBuffer), (cch - 1) * 2, 0)
         Catch
         End Try
