@@ -136,7 +136,7 @@ Partial Public Class frmMain
 
         ' The buffer is reallocated only when the chosen size changes. For example, 64 KB gives a
         ' 65,536-byte array with upper bound 65,535.
-        If storage.Length - 1 <> Convert.ToInt32(cmbSecurityBufferSize.SelectedItem) * 1024 - 1 Then storage = New [Byte](Convert.ToInt32(cmbSecurityBufferSize.SelectedItem) * 1024 - 1) {}
+        If storage.Length - 1 <> Convert.ToInt32(cmbSecurityBufferSize.SelectedItem) * 1024 - 1 Then ReDim storage(Convert.ToInt32(cmbSecurityBufferSize.SelectedItem) * 1024 - 1)
 
         ' ProgressBar.Maximum is an Int32. Files above Int32.MaxValue are counted in KB instead;
         ' for example, a 3 GB file gives a Maximum of 3,145,728.

@@ -278,7 +278,6 @@ Partial Public Class frmMain
             End If
         Catch fileError As Exception
             MessageBox.Show(fileError.Message)
-        Finally
         End Try
     End Sub
 

@@ -202,7 +202,7 @@ Friend Module modAPI
             DriveLetter &= "\"
         End If
 
-        Dim Result As Long = GetVolumeInformation(DriveLetter, _
+        GetVolumeInformation(DriveLetter, _
                              VolumeNameBuffer, _
                              Convert.ToUInt32(VolumeNameBuffer.Capacity), _
                              VolumeSerialNumber, _
@@ -270,18 +270,18 @@ Friend Module modAPI
 
         Dim hndProc As IntPtr = modAPI.GetCurrentProcess
         Dim hndTok As IntPtr = IntPtr.Zero
-        Dim tmp As Boolean = modAPI.OpenProcessToken(hndProc.ToInt32, modAPI.TOKEN_ADJUST_PRIVILEGES Or modAPI.TOKEN_QUERY, hndTok)
+        modAPI.OpenProcessToken(hndProc.ToInt32, modAPI.TOKEN_ADJUST_PRIVILEGES Or modAPI.TOKEN_QUERY, hndTok)
         Dim tokp As modAPI.TokPriv1Luid
 
         tokp.Count = 1
         tokp.Luid = 0
         tokp.Attr = modAPI.SE_PRIVILEGE_ENABLED
-        tmp = modAPI.LookupPrivilegeValue("", modAPI.SE_SHUTDOWN_NAME, tokp.Luid)
+        modAPI.LookupPrivilegeValue("", modAPI.SE_SHUTDOWN_NAME, tokp.Luid)
 
-        tmp = modAPI.AdjustTokenPrivileges(hndTok, False, tokp, 0, IntPtr.Zero, IntPtr.Zero)
+        modAPI.AdjustTokenPrivileges(hndTok, False, tokp, 0, IntPtr.Zero, IntPtr.Zero)
         modAPI.CloseHandle(hndTok)
 
-        tmp = modAPI.ExitWindowsEx(flg, 0)
+        modAPI.ExitWindowsEx(flg, 0)
 
     End Sub
 

@@ -212,7 +212,6 @@ Friend Module modFileIcons
         Dim hImgList(1) As Integer
         Dim ret As Boolean
         Dim fi As SHFILEINFO = New SHFILEINFO
-        Dim Flags As SHGFI = New SHGFI
 
         Try
             If LargeIcon Then
@@ -253,7 +252,6 @@ Friend Module modFileIcons
         Dim hImgList(1) As Integer
         Dim ret As Boolean
         Dim fi As SHFILEINFO = New SHFILEINFO
-        Dim Flags As SHGFI = New SHGFI
 
         Try
             If LargeIcon Then

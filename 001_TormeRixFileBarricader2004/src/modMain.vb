@@ -32,8 +32,7 @@ Module modMain
                     Dim regKey As RegistryKey = Registry.CurrentUser. _
                         OpenSubKey(AppRegKey & "\Files")
                     If regKey Is Nothing Then Exit Sub
-                    Dim regValues(0) As String
-                    regValues = regKey.GetValueNames
+                    Dim regValues() As String = regKey.GetValueNames
                     regKey.Close()
                     ' Self-decrypt mode needs exactly one value name under the Files key; no
                     ' key, no values or several values exit silently.

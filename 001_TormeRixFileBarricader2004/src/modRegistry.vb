@@ -59,7 +59,6 @@ Module modRegistry
     Friend Function WriteUserRegValue(ByVal sKey As String, ByVal sItem As String, _
         ByVal sValue As String) As Boolean
         Dim regKey As RegistryKey
-        Dim regStore As Registry
         Try
             ' CreateSubKey opens the key if it exists or creates the whole path, and returns
             ' it writable. A String value is stored as REG_SZ.
@@ -70,7 +69,6 @@ Module modRegistry
         Finally
             If Not regKey Is Nothing Then regKey.Close()
             regKey = Nothing
-            regStore = Nothing
         End Try
         Return True
     End Function
@@ -80,7 +78,6 @@ Module modRegistry
     ''' </summary>
     Friend Function ReadUserRegValue(ByVal sKey As String, ByVal sItem As String) As String
         Dim regKey As RegistryKey
-        Dim regStore As Registry
         Dim sReturn As String
         Try
             regKey = Registry.CurrentUser.OpenSubKey(sKey)
@@ -93,7 +90,6 @@ Module modRegistry
         Finally
             If Not regKey Is Nothing Then regKey.Close()
             regKey = Nothing
-            regStore = Nothing
         End Try
         If sReturn Is Nothing Then Return ""
         Return sReturn
@@ -105,7 +101,6 @@ Module modRegistry
     Friend Function WriteSystemRegValue(ByVal sKey As String, ByVal sItem As String, _
         ByVal sValue As String) As Boolean
         Dim regKey As RegistryKey
-        Dim regStore As Registry
         Try
             ' Writing under HKEY_LOCAL_MACHINE needs administrative rights; without them this
             ' returns False.
@@ -116,7 +111,6 @@ Module modRegistry
         Finally
             If Not regKey Is Nothing Then regKey.Close()
             regKey = Nothing
-            regStore = Nothing
         End Try
         Return True
     End Function
@@ -126,7 +120,6 @@ Module modRegistry
     ''' </summary>
     Friend Function ReadSystemRegValue(ByVal sKey As String, ByVal sItem As String) As String
         Dim regKey As RegistryKey
-        Dim regStore As Registry
         Dim sReturn As String
         Try
             regKey = Registry.LocalMachine.OpenSubKey(sKey)
@@ -136,7 +129,6 @@ Module modRegistry
         Finally
             If Not regKey Is Nothing Then regKey.Close()
             regKey = Nothing
-            regStore = Nothing
         End Try
         If sReturn Is Nothing Then Return ""
         Return sReturn
@@ -147,7 +139,6 @@ Module modRegistry
     ''' </summary>
     Friend Function DeleteUserRegValue(ByVal sKey As String, ByVal sItem As String) As Boolean
         Dim regKey As RegistryKey
-        Dim regStore As Registry
         Try
             ' The key is opened writable because DeleteValue needs it. DeleteValue throws if
             ' the value is absent, so a missing value also returns False.
@@ -158,7 +149,6 @@ Module modRegistry
         Finally
             If Not regKey Is Nothing Then regKey.Close()
             regKey = Nothing
-            regStore = Nothing
         End Try
         Return True
     End Function
@@ -168,7 +158,6 @@ Module modRegistry
     ''' </summary>
     Friend Function DeleteSystemRegValue(ByVal sKey As String, ByVal sItem As String) As Boolean
         Dim regKey As RegistryKey
-        Dim regStore As Registry
         Try
             regKey = Registry.LocalMachine.OpenSubKey(sKey, True)
             regKey.DeleteValue(sItem)
@@ -177,7 +166,6 @@ Module modRegistry
         Finally
             If Not regKey Is Nothing Then regKey.Close()
             regKey = Nothing
-            regStore = Nothing
         End Try
         Return True
     End Function
@@ -186,15 +174,12 @@ Module modRegistry
     ''' Deletes a registry key from HKEY_CURRENT_USER.
     ''' </summary>
     Friend Function DeleteUserRegKey(ByVal sKey As String) As Boolean
-        Dim regStore As Registry
         Try
             ' DeleteSubKey throws when the key has subkeys or does not exist, so only an
             ' existing leaf key can be removed and return True.
             Registry.CurrentUser.DeleteSubKey(sKey)
         Catch
             Return False
-        Finally
-            regStore = Nothing
         End Try
         Return True
     End Function
@@ -203,13 +188,10 @@ Module modRegistry
     ''' Deletes a registry key from HKEY_LOCAL_MACHINE.
     ''' </summary>
     Friend Function DeleteSystemRegKey(ByVal sKey As String) As Boolean
-        Dim regStore As Registry
         Try
             Registry.LocalMachine.DeleteSubKey(sKey)
         Catch
             Return False
-        Finally
-            regStore = Nothing
         End Try
         Return True
     End Function
@@ -220,7 +202,6 @@ Module modRegistry
     Friend Function WriteClassesRegValue(ByVal sKey As String, ByVal sItem As String, _
         ByVal sValue As String) As Boolean
         Dim regKey As RegistryKey
-        Dim regStore As Registry
         Try
             ' Main calls this at startup and ignores the result.
             regKey = Registry.ClassesRoot.CreateSubKey(sKey)
@@ -230,7 +211,6 @@ Module modRegistry
         Finally
             If Not regKey Is Nothing Then regKey.Close()
             regKey = Nothing
-            regStore = Nothing
         End Try
         Return True
     End Function
