@@ -1,11 +1,6 @@
 Imports System.IO
-Imports System.Security
 Imports System.Security.Cryptography
-Imports System.Security.Cryptography.X509Certificates
 Imports System.Text
-
-Imports Microsoft
-Imports Microsoft.Win32
 
 Partial Public Class frmMain
 

@@ -1,12 +1,6 @@
-Imports System.Diagnostics.FileVersionInfo
 Imports System.IO
-Imports System.Runtime.InteropServices
-Imports System.Security.Cryptography
 Imports System.Text
 Imports System.Threading
-Imports System.Windows.Forms
-Imports Microsoft.Win32.Registry
-Imports Microsoft.Win32.RegistryKey
 
 Partial Public Class frmMain
 

@@ -246,12 +246,12 @@ Public Class PropertySheetBase
         End If
         If m_ShowHelpButton Then m_PropSheet.dwFlags = m_PropSheet.dwFlags Or ComDefs.PSP_FLAGS.PSP_HASHELP
 
-        Dim RsrcDesc As ComDefs.DLGTEMPLATE
-        RsrcDesc.Style = ComDefs.WindowStyles.WS_VISIBLE Or ComDefs.WindowStyles.WS_CHILD Or ComDefs.WindowStyles.WS_CLIPSIBLINGS Or ComDefs.WindowStyles.WS_CAPTION
+        Dim template As ComDefs.DLGTEMPLATE
+        template.Style = ComDefs.WindowStyles.WS_VISIBLE Or ComDefs.WindowStyles.WS_CHILD Or ComDefs.WindowStyles.WS_CLIPSIBLINGS Or ComDefs.WindowStyles.WS_CAPTION
         ' The template comes from the COM task heap and is freed in Callback on PSPCB_RELEASE. It
         ' must stay valid until then.
-        m_PropSheet.pResource = Marshal.AllocCoTaskMem(Marshal.SizeOf(RsrcDesc))
-        Marshal.StructureToPtr(RsrcDesc, m_PropSheet.pResource, False)
+        m_PropSheet.pResource = Marshal.AllocCoTaskMem(Marshal.SizeOf(template))
+        Marshal.StructureToPtr(template, m_PropSheet.pResource, False)
         m_PropSheet.pfnDlgProc = AddressOf PageProc
         m_PropSheet.pfnCallback = AddressOf Callback
         m_PropSheet.pszTitle = Me.Text
